@@ -1,0 +1,64 @@
+Imports TalmeZo.OpenNETCF_EX.Win32
+Imports Microsoft.WindowsCE.Forms
+
+Namespace com.renritor.util.ce
+Public Class HotButton
+    ''' <summary>
+    ''' Each id equals its key code, so the WParam of WM_HOTKEY gives the key code back. Pass the
+    ''' handle of the window whose WndProc receives these messages.
+    ''' </summary>
+    Public Shared Sub Register5HotKey(ByVal hWnd As IntPtr)
+        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, 193)
+
+        CeCoreImport.RegisterHotKey(hWnd, 193, KeyModifiers.Windows, 193)
+
+        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, 194)
+        CeCoreImport.RegisterHotKey(hWnd, 194, KeyModifiers.Windows, 194)
+
+        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, 195)
+        CeCoreImport.RegisterHotKey(hWnd, 195, KeyModifiers.Windows, 195)
+
+        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, 196)
+        CeCoreImport.RegisterHotKey(hWnd, 196, KeyModifiers.Windows, 196)
+
+
+        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, 197)
+        CeCoreImport.RegisterHotKey(hWnd, 197, KeyModifiers.Windows, 197)
+    End Sub
+End Class
+
+Public Class ButtonMessageWindow
+    Inherits MessageWindow
+
+    ' Keep track of the ButtonExample object
+    Private example As HardBtnHandle
+
+    ''' <summary>
+    ''' Windows WM_HOTKEY message id; its WParam holds the registered hotkey id.
+    ''' </summary>
+    Public Shared WM_HOTKEY As Integer = &H312
+
+    ' This constructor simply copies the caller's
+    ' ButtonExample reference for our use
+    Public Sub New(ByVal example As HardBtnHandle)
+        MyBase.New()
+
+        Me.example = example
+    End Sub
+
+    ' Override WndProc to handle WM_HOTKEY messages
+    ' Simply notify our ButtonExample object that a
+    ' hotkey message was received
+    Protected Overrides Sub WndProc(ByRef msg As Microsoft.WindowsCE.Forms.Message)
+        ' Hotkey messages go only to the handler; every other message goes to the base window.
+        Select Case msg.Msg
+            Case ButtonMessageWindow.WM_HOTKEY
+                example.hardBtnPressed(msg.WParam.ToInt32())
+            Case Else
+                MyBase.WndProc(msg)
+        End Select
+    End Sub
+End Class
+
+
+End Namespace

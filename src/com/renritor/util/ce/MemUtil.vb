@@ -1,0 +1,5 @@
+Namespace com.renritor.util.ce
+Public Class MemUtil
+
+End Class
+End Namespace

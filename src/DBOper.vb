@@ -89,7 +89,7 @@ Public Class DBOper
     ''' Loads every server matching whereSql into ServerItem objects, each with a Session for its
     ''' host.
     ''' </summary>
-    Shared Function getServers(ByVal whereSql As String) As ArrayList
+    Shared Function getServers(ByVal whereSql As String, ByVal ParamArray values() As Object) As ArrayList
         Dim sql As String = "select serverid, serverhost, servername, serverport,loginname,loginpwd,allowpost,email,nickname,signature,lastcheck from server"
         ' whereSql is appended with no separator, so it must start with a space, e.g. " where
         ' serverid = 1".
@@ -104,6 +104,7 @@ Public Class DBOper
         ' If a SqlCeException occurs, the rows read before it are still returned.
         Try
             cm = New SqlCeCommand(sql)
+            addParameters(cm, values)
             cm.CommandType = CommandType.Text
             cm.Connection = getConnection()
             dr = cm.ExecuteReader(CommandBehavior.SingleResult)
@@ -289,7 +290,7 @@ Public Class DBOper
     ''' <summary>
     ''' Same whereSql rule as getServers: it must start with a space.
     ''' </summary>
-    Shared Function getGroups(ByVal whereSql As String) As ArrayList
+    Shared Function getGroups(ByVal whereSql As String, ByVal ParamArray values() As Object) As ArrayList
         Dim groups As New ArrayList
         Dim sql As String = "select groupid, serverid, groupname, lastactive,allowpost,subed,maxsvrarticleid from newsgroup"
         If (Not whereSql Is Nothing) Then
@@ -300,6 +301,7 @@ Public Class DBOper
 
         Try
             cm = New SqlCeCommand(sql)
+            addParameters(cm, values)
             cm.CommandType = CommandType.Text
             cm.Connection = getConnection()
             dr = cm.ExecuteReader(CommandBehavior.SingleResult)
@@ -592,7 +594,7 @@ Public Class DBOper
     ''' where is appended after a trailing space; a blank or Nothing where returns every article.
     ''' The body is not loaded here.
     ''' </summary>
-    Shared Function getArticles(ByVal where As String) As ArrayList
+    Shared Function getArticles(ByVal where As String, ByVal ParamArray values() As Object) As ArrayList
         Dim articles As New ArrayList
 
         Dim sql As String = "select articleid,parentid,postdate,author,subject,messageid,groupid from article "
@@ -605,6 +607,7 @@ Public Class DBOper
 
         Try
             cm = New SqlCeCommand(sql)
+            addParameters(cm, values)
             cm.Connection = getConnection()
             cm.CommandType = CommandType.Text
             dr = cm.ExecuteReader(CommandBehavior.SingleResult)
@@ -999,7 +1002,7 @@ Public Class DBOper
     ''' Same whereSql rule as the other readers: it follows a trailing space and is inlined as
     ''' given.
     ''' </summary>
-    Shared Function getSaveArticle(ByVal whereSql As String) As ArrayList
+    Shared Function getSaveArticle(ByVal whereSql As String, ByVal ParamArray values() As Object) As ArrayList
         Dim sql As String = "select savearticleid,postdate,subject,reference,groupname,body,status from savearticle "
         If (Not whereSql Is Nothing) Then
             sql += whereSql
@@ -1011,6 +1014,7 @@ Public Class DBOper
 
         Try
             cm = New SqlCeCommand(sql)
+            addParameters(cm, values)
             cm.Connection = getConnection()
             cm.CommandType = CommandType.Text
             dr = cm.ExecuteReader(CommandBehavior.SingleResult)
@@ -1279,5 +1283,30 @@ Public Class DBOper
         End Try
 
         Return hash
+    End Function
+    ''' <summary>
+    ''' Binds each value to the next ? of the command, in order.
+    ''' </summary>
+    Private Shared Sub addParameters(ByVal cm As SqlCeCommand, ByVal values() As Object)
+        For i As Integer = 0 To values.Length - 1
+            Dim para As New SqlCeParameter("p" & i, SqlDbType.Variant)
+            para.Value = values(i)
+            cm.Parameters.Add(para)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The groups of that name on that server.
+    ''' </summary>
+    Shared Function getOneGroup(ByVal groupName As String, ByVal serverId As Integer) As ArrayList
+        Return getGroups(" where serverid = ? and groupname = ?", serverId, groupName)
+    End Function
+
+    ''' <summary>
+    ''' Subscribes the group. The newsgroup table has no column for a sync state, so syncState is
+    ''' not stored.
+    ''' </summary>
+    Shared Function subGroup(ByVal serverId As Integer, ByVal groupName As String, ByVal syncState As Byte) As Boolean
+        Return updateGroupSubed(serverId, groupName, True)
     End Function
 End Class

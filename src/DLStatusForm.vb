@@ -189,6 +189,7 @@ Public Class DLStatusForm
                 Me.strGroup = gi.groupName
                 lblGroup.Invoke(New EventHandler(AddressOf Me.updateGroupTxt))
                 For i As Integer = beginIndex To endIndex
+                    body = Nothing
                     maxSvrArticleId = newArticleIds.Item(i)
                     Dim a As Article = New Article(maxSvrArticleId)
                     serverItem.session.getArticleHeader(a)

@@ -15,7 +15,7 @@ Public Class MemUtil
     ''' <param name="uFlags">Allocation flags</param>
     ''' <param name="uBytes">Number of bytes to allocate.</param>
     ''' <returns>Pointer to allocated memory; IntPtr.Zero indicates failure.</returns>
-    <DllImport("CoreDll")> _
+    <DllImport("CoreDll", EntryPoint:="LocalAlloc")> _
     Public Shared Function LocalAllocCE(ByVal uFlags As Integer, ByVal uBytes As Integer) As IntPtr
     End Function
 

@@ -326,10 +326,10 @@ Public Class OptionForm
   End Sub
 
   Private Sub pnlColorReplyto_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles pnlColorReplyto.Click
-    cd.Color = Color.FromArgb(Config.instant.colorDate)
+    cd.Color = Color.FromArgb(Config.instant.colorReplyto)
     If cd.ShowDialog() = DialogResult.OK Then
-      Config.instant.colorDate = cd.Color.ToArgb
-      pnlColorDate.BackColor = cd.Color
+      Config.instant.colorReplyto = cd.Color.ToArgb
+      pnlColorReplyto.BackColor = cd.Color
     End If
   End Sub
 

@@ -93,30 +93,30 @@ Partial Public Class ServerForm
 		Dim res As Boolean = True
 		If txtServerAddress.Text.Trim.Length = 0 Then
 			If Config.instant.isWarnAbandonNewSvr Then
-				If Helper.waringBox(Constant.ServerName_Need & Constant.NewLine & Constant.Warning_Close_Without_Save) = DialogResult.No Then
-					res = False
-				End If
-			End If
-		ElseIf txtServerName.Text.Trim.Length = 0 Then
-			If Config.instant.isWarnAbandonNewSvr = False Then
 				If Helper.waringBox(Constant.ServerAddress_Need & Constant.NewLine & Constant.Warning_Close_Without_Save) = DialogResult.No Then
 					res = False
 				End If
 			End If
+		ElseIf txtServerName.Text.Trim.Length = 0 Then
+			If Config.instant.isWarnAbandonNewSvr Then
+				If Helper.waringBox(Constant.ServerName_Need & Constant.NewLine & Constant.Warning_Close_Without_Save) = DialogResult.No Then
+					res = False
+				End If
+			End If
 		ElseIf txtPort.Text.Trim.Length = 0 Then
-			If Config.instant.isWarnAbandonNewSvr = False Then
+			If Config.instant.isWarnAbandonNewSvr Then
 				If Helper.waringBox(Constant.Port_Need & Constant.NewLine & Constant.Warning_Close_Without_Save) = DialogResult.No Then
 					res = False
 				End If
 			End If
 		ElseIf txtEmail.Text.Trim.Length = 0 Then
-			If Config.instant.isWarnAbandonNewSvr = False Then
+			If Config.instant.isWarnAbandonNewSvr Then
 				If Helper.waringBox(Constant.Email_Need & Constant.NewLine & Constant.Warning_Close_Without_Save) = DialogResult.No Then
 					res = False
 				End If
 			End If
 		ElseIf txtNickname.Text.Trim.Length = 0 Then
-			If Config.instant.isWarnAbandonNewSvr = False Then
+			If Config.instant.isWarnAbandonNewSvr Then
 				If Helper.waringBox(Constant.Nickname_Need & Constant.NewLine & Constant.Warning_Close_Without_Save) = DialogResult.No Then
 					res = False
 				End If
@@ -132,7 +132,7 @@ Partial Public Class ServerForm
 		Dim res As Boolean
 		If si.serverId = 0 Then
 			'to new server
-			res = DBOper.addServer(txtServerName.Text.Trim, txtServerAddress.Text.Trim, CInt(txtPort.Text.Trim), txtUsername.Text.Trim, txtPassword.Text.Trim, txtEmail.Text.Trim, txtNickname.Text.Trim, Nothing)
+			res = DBOper.addServer(txtServerName.Text.Trim, txtServerAddress.Text.Trim, CInt(txtPort.Text.Trim), txtUsername.Text.Trim, txtPassword.Text.Trim, txtEmail.Text.Trim, txtNickname.Text.Trim, txtSignature.Text)
 			If res = False Then
 				MessageBox.Show(Constant.Add_Server_Error)
 			Else
@@ -142,7 +142,7 @@ Partial Public Class ServerForm
 				si.session = New Session(txtServerAddress.Text)
 			End If
 		Else
-			res = DBOper.updateServer(si.serverId, txtServerName.Text.Trim, txtServerAddress.Text.Trim, CInt(txtPort.Text.Trim), txtUsername.Text.Trim, txtPassword.Text.Trim, txtEmail.Text.Trim, txtNickname.Text.Trim, Nothing, lastCheck)
+			res = DBOper.updateServer(si.serverId, txtServerName.Text.Trim, txtServerAddress.Text.Trim, CInt(txtPort.Text.Trim), txtUsername.Text.Trim, txtPassword.Text.Trim, txtEmail.Text.Trim, txtNickname.Text.Trim, txtSignature.Text, lastCheck)
 			If res = False Then
 				MessageBox.Show(Constant.Update_Server_Error)
 			End If

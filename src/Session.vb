@@ -491,7 +491,7 @@ Public Class Session
     End Function
 
     Public Function forceStart() As Integer
-        Return (forceStart(Nothing, Nothing))
+        Return (forceStart(userName, passwd))
     End Function
 
     Public Function forceStart(ByVal username As String, ByVal password As String) As Integer

@@ -168,6 +168,11 @@ Public Class Config
     Public sortBy As Integer
 
     ''' <summary>
+    ''' One of define.Group_SyncState_*, for a group subscribed by name.
+    ''' </summary>
+    Public defaultSyncSetting As Byte
+
+    ''' <summary>
     ''' Returns the same instance on every call.
     ''' </summary>
     Public Shared Function instant() As Config
@@ -250,6 +255,7 @@ Public Class Config
         Me.isSortByAsc = False
         ' Default order is by date with isSortByAsc False.
         Me.sortBy = Constant.sortByDate
+        Me.defaultSyncSetting = define.Group_SyncState_BodyAndSubject
 
     End Sub
 

@@ -1,0 +1,98 @@
+Imports System.IO
+Imports System.Net.Sockets
+
+''' <summary>
+''' What the tests share: a fresh database and options, articles put on the INN server, and
+''' answers to the dialogs that the program opens.
+''' </summary>
+Public Module Support
+    Public ReadOnly DbFile As String = Path.Combine(Helper.getStoragePath(), Constant.dbFileName)
+    Public ReadOnly IniFile As String = Path.Combine(Helper.getStoragePath(), Constant.iniFileName)
+    Public Const Host As String = "127.0.0.1"
+    Public Const OpenPort As Integer = 1119
+    Public Const AuthPort As Integer = 1120
+
+    ''' <summary>
+    ''' An empty database made by createDb, no options file and the default options.
+    ''' </summary>
+    Public Sub freshStore()
+        Directory.CreateDirectory(Helper.getStoragePath())
+        File.Delete(DbFile)
+        File.Delete(IniFile)
+        DBOper.createDb(DbFile)
+        Dim defaults As Object = Activator.CreateInstance(GetType(Config), True)
+        For Each field As Reflection.FieldInfo In GetType(Config).GetFields()
+            field.SetValue(Config.instant, field.GetValue(defaults))
+        Next
+        FormMain.isRegister = False
+    End Sub
+
+    ''' <summary>
+    ''' Posts an article with its own Date header straight to the server and returns its
+    ''' Message-ID.
+    ''' </summary>
+    Public Function postRaw(ByVal group As String, ByVal subject As String, ByVal body As String, Optional ByVal references As String = Nothing, Optional ByVal extraHeader As String = Nothing) As String
+        Dim messageId As String = "<" & Guid.NewGuid().ToString("N") & "@talmezo.test>"
+        Using client As New TcpClient(Host, OpenPort)
+            Dim reader As New StreamReader(client.GetStream())
+            Dim writer As New StreamWriter(client.GetStream())
+            writer.NewLine = vbCrLf
+            writer.AutoFlush = True
+            reader.ReadLine()
+            writer.WriteLine("POST")
+            Assert.StartsWith("340", reader.ReadLine())
+            writer.WriteLine("From: Tester <tester@talmezo.test>")
+            writer.WriteLine("Newsgroups: " & group)
+            writer.WriteLine("Subject: " & subject)
+            writer.WriteLine("Message-ID: " & messageId)
+            writer.WriteLine("Date: " & DateTime.UtcNow.ToString("ddd, dd MMM yyyy HH:mm:ss +0000", Globalization.CultureInfo.InvariantCulture))
+            If references IsNot Nothing Then writer.WriteLine("References: " & references)
+            If extraHeader IsNot Nothing Then writer.WriteLine(extraHeader)
+            writer.WriteLine("")
+            writer.WriteLine(body)
+            writer.WriteLine(".")
+            Assert.StartsWith("240", reader.ReadLine())
+            writer.WriteLine("QUIT")
+        End Using
+        Return messageId
+    End Function
+
+    ''' <summary>
+    ''' Runs answer on the next form of type T that opens, inside its own message loop.
+    ''' </summary>
+    Public Sub whenShown(Of T As Form)(ByVal answer As Action(Of T))
+        Dim timer As New Timer()
+        timer.Interval = 50
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms
+                                       If TypeOf f Is T AndAlso f.Visible Then
+                                           timer.Stop()
+                                           answer(CType(f, T))
+                                           Return
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Answers the next message box and returns its text once it has been shown.
+    ''' </summary>
+    Public Function answerMessageBox(ByVal result As DialogResult) As Func(Of String)
+        Dim text As String = Nothing
+        Dim timer As New Timer()
+        timer.Interval = 50
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms
+                                       If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                                           timer.Stop()
+                                           text = CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+                                           f.DialogResult = result
+                                           Return
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+        Return Function() text
+    End Function
+End Module

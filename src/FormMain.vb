@@ -245,7 +245,7 @@ Public Class FormMain
         rtbArticle.SelectionColor = Color.Black
         rtbArticle.AppendText(Constant.NewLine)
         bodyStart = rtbArticle.TextLength
-        rtbArticle.AppendText(body)
+        If Not body Is Nothing Then rtbArticle.AppendText(body)
     End Sub
 
     Private Sub appendField(ByVal isShow As Boolean, ByVal name As String, ByVal value As String, ByVal color As Long)

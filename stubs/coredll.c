@@ -16,6 +16,8 @@
 #define LMEM_ZEROINIT 0x40
 
 static pthread_mutex_t lock = PTHREAD_MUTEX_INITIALIZER;
+#define LOCK() pthread_mutex_lock(&lock)
+#define UNLOCK() pthread_mutex_unlock(&lock)
 
 /* Soft input panel: a desktop has none, so only its state is remembered. */
 static int sip_state;
@@ -52,36 +54,30 @@ static Window find_named(Display *d, Window w, const char *name, int depth) {
     return found;
 }
 
-intptr_t FindWindow(const char *className, const char *windowName) {
-    Display *d; Window w; XErrorHandler old;
+static XErrorHandler x_begin(void) { LOCK(); return XSetErrorHandler(ignore_x_error); }
+static void x_end(Display *d, XErrorHandler old) {
+    XSync(d, False); XSetErrorHandler(old); UNLOCK(); XCloseDisplay(d);
+}
+
+intptr_t FindWindow(const char *className, const char *windowName) {   /* by name only */
+    Display *d; XErrorHandler old; Window w;
     (void)className;
     if (!windowName || !(d = XOpenDisplay(NULL))) return 0;
-    pthread_mutex_lock(&lock);
-    old = XSetErrorHandler(ignore_x_error);
-    w = find_named(d, DefaultRootWindow(d), windowName, 0);
-    XSync(d, False);
-    XSetErrorHandler(old);
-    pthread_mutex_unlock(&lock);
-    XCloseDisplay(d);
+    old = x_begin(); w = find_named(d, DefaultRootWindow(d), windowName, 0); x_end(d, old);
     return (intptr_t)w;
 }
 
-int ShowWindow(intptr_t hwnd, int cmd) {
+int ShowWindow(intptr_t hwnd, int cmd) {   /* TRUE when the window exists; SW_MINIMIZE iconifies */
     Display *d; XErrorHandler old; XWindowAttributes attrs; int ok;
     if (!hwnd || !(d = XOpenDisplay(NULL))) return FALSE;
-    pthread_mutex_lock(&lock);
-    old = XSetErrorHandler(ignore_x_error);
+    old = x_begin();
     ok = XGetWindowAttributes(d, (Window)hwnd, &attrs) != 0;
     if (ok && cmd == SW_MINIMIZE) ok = XIconifyWindow(d, (Window)hwnd, DefaultScreen(d)) != 0;
-    XFlush(d);
-    XSync(d, False);
-    XSetErrorHandler(old);
-    pthread_mutex_unlock(&lock);
-    XCloseDisplay(d);
+    XFlush(d); x_end(d, old);
     return ok;
 }
 
-/* Hardware button hotkeys: a table of registrations; one per modifiers+key combination. */
+/* Hardware button hotkeys: a table of registrations, one per modifiers+key combination. */
 static struct { intptr_t hwnd; int id, modifiers, key; } hotkeys[32];
 static int nhotkeys;
 
@@ -92,36 +88,36 @@ static void drop_hotkey(int modifiers, int key) {
 }
 
 int UnregisterFunc1(int modifiers, int key) {
-    pthread_mutex_lock(&lock); drop_hotkey(modifiers, key); pthread_mutex_unlock(&lock);
+    LOCK(); drop_hotkey(modifiers, key); UNLOCK();
     return TRUE;
 }
 
 int RegisterHotKey(intptr_t hwnd, int id, int modifiers, int key) {
-    int ok = FALSE;
-    pthread_mutex_lock(&lock);
+    int ok;
+    LOCK();
     drop_hotkey(modifiers, key);
-    if (nhotkeys < (int)(sizeof hotkeys / sizeof hotkeys[0])) {
+    if ((ok = nhotkeys < (int)(sizeof hotkeys / sizeof hotkeys[0]))) {
         hotkeys[nhotkeys].hwnd = hwnd; hotkeys[nhotkeys].id = id;
-        hotkeys[nhotkeys].modifiers = modifiers; hotkeys[nhotkeys++].key = key; ok = TRUE;
+        hotkeys[nhotkeys].modifiers = modifiers; hotkeys[nhotkeys++].key = key;
     }
-    pthread_mutex_unlock(&lock);
+    UNLOCK();
     return ok;
 }
 
-/* Local heap: the clipboard frees what it is given with free(). */
+/* Local heap: the clipboard frees the blocks it is given with free(). */
 void *LocalAlloc(unsigned int flags, unsigned int bytes) {
     if (bytes == 0) bytes = 1;
     return (flags & LMEM_ZEROINIT) ? calloc(1, bytes) : malloc(bytes);
 }
 
-/* Clipboard held in the process. It is open to one thread at a time (that thread may open it
- * again); while open, that thread may empty it and set and get data. Set takes ownership of the
- * handle, freeing the one it replaces. */
+/* Clipboard held in the process. One thread at a time has it open (and may open it again);
+ * only that thread may empty it and set or get data. Set takes ownership of the handle,
+ * freeing the one it replaces; Empty frees them all. */
 static struct { int format; void *data; } clips[16];
 static int nclips, clip_open;
 static pthread_t clip_owner;
 
-static int is_open_here(void) { return clip_open && pthread_equal(clip_owner, pthread_self()); }
+static int open_here(void) { return clip_open && pthread_equal(clip_owner, pthread_self()); }
 static int find_clip(int format) {
     int i;
     for (i = 0; i < nclips; i++) if (clips[i].format == format) return i;
@@ -131,32 +127,28 @@ static int find_clip(int format) {
 intptr_t OpenClipboard(intptr_t hwnd) {
     int ok;
     (void)hwnd;
-    pthread_mutex_lock(&lock);
-    if ((ok = !clip_open || is_open_here())) { clip_open = TRUE; clip_owner = pthread_self(); }
-    pthread_mutex_unlock(&lock);
+    LOCK();
+    if ((ok = !clip_open || open_here())) { clip_open = TRUE; clip_owner = pthread_self(); }
+    UNLOCK();
     return ok;
 }
 
 intptr_t CloseClipboard(void) {
     int ok;
-    pthread_mutex_lock(&lock);
-    if ((ok = is_open_here())) clip_open = FALSE;
-    pthread_mutex_unlock(&lock);
+    LOCK(); if ((ok = open_here())) clip_open = FALSE; UNLOCK();
     return ok;
 }
 
 int EmptyClipboard(void) {
     int ok;
-    pthread_mutex_lock(&lock);
-    if ((ok = is_open_here())) { while (nclips > 0) free(clips[--nclips].data); }
-    pthread_mutex_unlock(&lock);
+    LOCK(); if ((ok = open_here())) while (nclips > 0) free(clips[--nclips].data); UNLOCK();
     return ok;
 }
 
 intptr_t SetClipboardData(int format, intptr_t handle) {
     int i; intptr_t result = 0;
-    pthread_mutex_lock(&lock);
-    if (handle && is_open_here()) {
+    LOCK();
+    if (handle && open_here()) {
         if ((i = find_clip(format)) < 0 && nclips < (int)(sizeof clips / sizeof clips[0])) {
             i = nclips++; clips[i].format = format; clips[i].data = NULL;
         }
@@ -165,20 +157,18 @@ intptr_t SetClipboardData(int format, intptr_t handle) {
             clips[i].data = (void *)handle; result = handle;
         }
     }
-    pthread_mutex_unlock(&lock);
+    UNLOCK();
     return result;
 }
 
 intptr_t GetClipboardData(int format) {
     int i; intptr_t result = 0;
-    pthread_mutex_lock(&lock);
-    if (is_open_here() && (i = find_clip(format)) >= 0) result = (intptr_t)clips[i].data;
-    pthread_mutex_unlock(&lock);
+    LOCK(); if (open_here() && (i = find_clip(format)) >= 0) result = (intptr_t)clips[i].data; UNLOCK();
     return result;
 }
 
 int IsClipboardFormatAvailable(int format) {
     int ok;
-    pthread_mutex_lock(&lock); ok = find_clip(format) >= 0; pthread_mutex_unlock(&lock);
+    LOCK(); ok = find_clip(format) >= 0; UNLOCK();
     return ok;
 }

@@ -22,6 +22,7 @@ Public Class FormMainTests
         DBOper.updateGroupSubed(si.serverId, "misc.test", True)
         Dim node As New TreeNode(si.serverName)
         node.Tag = si
+        node.Nodes.Add("misc.test").Tag = DBOper.getGroups(Nothing)(0)
         f.tvServer.Nodes.Add(node)
         Return node
     End Function
@@ -33,7 +34,7 @@ Public Class FormMainTests
     <Fact>
     Public Sub StartReadsOptionsCreatesTheDatabaseAndFillsTheTree()
         freshStore()
-        DBOper.addServer("inn", Host, OpenPort, "", "", "me@talmezo.test", "Me", "")
+        DBOper.addServer("inn", Host, OpenPort, "", "", "me@talmezo.test", "Me", "x")
         Dim sid As Integer = DBOper.getServerIdByName("inn")
         DBOper.addGroup("misc.test", True, sid)
         DBOper.addGroup("misc.demo", True, sid)
@@ -164,6 +165,240 @@ Public Class FormMainTests
         Dim si As ServerItem = CType(DBOper.getServers(Nothing)(0), ServerItem)
         Assert.True(si.lastCheck > DateTime.Now.AddMinutes(-1))
         Assert.Equal(1, DBOper.getGroups(" where groupname = 'misc.demo'").Count)
+        f.Close()
+    End Sub
+    ''' <summary>
+    ''' The highest article number the server has in misc.test now.
+    ''' </summary>
+    Private Function highMark() As Integer
+        Dim s As New Session(Host, OpenPort)
+        s.forceStart()
+        Dim ids As New ArrayList
+        s.getAllArticleIDs("misc.test", ids, 0)
+        s.close()
+        If ids.Count = 0 Then Return 0
+        Return CInt(ids(ids.Count - 1))
+    End Function
+
+    ''' <summary>
+    ''' Selects misc.test once the saving threads have stored count articles in it.
+    ''' </summary>
+    Private Sub showGroup(ByVal f As FormMain, ByVal svrNode As TreeNode, ByVal count As Integer)
+        Dim until As DateTime = DateTime.Now.AddSeconds(10)
+        While DBOper.getArticles(" where groupid = ?", groupId("misc.test")).Count < count AndAlso DateTime.Now < until
+            Threading.Thread.Sleep(100)
+        End While
+        f.tvServer.SelectedNode = svrNode
+        f.tvServer.SelectedNode = svrNode.Nodes(0)
+    End Sub
+
+    Private Function storedArticle(ByVal subject As String) As ArticleItem
+        Return CType(DBOper.getArticles(" where subject = ?", subject)(0), ArticleItem)
+    End Function
+
+    <Fact>
+    Public Sub DownloadedRepliesStandUnderTheirParent()
+        freshStore()
+        Dim f As FormMain = startMain()
+        Dim svrNode As TreeNode = addInn(f)
+        DBOper.updateGroupMaxSvrArticleId(highMark(), groupId("misc.test"))
+        Dim tag As String = Guid.NewGuid().ToString("N")
+        Dim parent As String = postRaw("misc.test", "thread " & tag, "parent body")
+        postRaw("misc.test", "Re: thread " & tag, "reply body", parent)
+        f.tvServer.SelectedNode = svrNode
+        f.mnuDownload.PerformClick()
+        showGroup(f, svrNode, 2)
+        Assert.Equal(1, f.tvThread.Nodes.Count)
+        Assert.Equal("thread " & tag, f.tvThread.Nodes(0).Text)
+        Assert.Equal("Re: thread " & tag, f.tvThread.Nodes(0).Nodes(0).Text)
+        Assert.Equal("parent body", storedArticle("thread " & tag).loadBodyFromDB())
+        Assert.Equal(highMark(), CType(DBOper.getGroups(" where groupname = 'misc.test'")(0), GroupItem).maxSvrArticleId)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ArticleOverTheLineLimitIsStoredWithoutBodyAndFetchedWhenRead()
+        freshStore()
+        Config.instant.isLimitDownloadArticleLinesCount = True
+        Config.instant.downloadArticleLimitLinesCount = 3
+        Dim f As FormMain = startMain()
+        Dim svrNode As TreeNode = addInn(f)
+        DBOper.updateGroupMaxSvrArticleId(highMark(), groupId("misc.test"))
+        Dim tag As String = Guid.NewGuid().ToString("N")
+        postRaw("misc.test", "short " & tag, "one line", Nothing, "Lines: 1")
+        postRaw("misc.test", "long " & tag, "1" & vbCrLf & "2" & vbCrLf & "3" & vbCrLf & "4" & vbCrLf & "5", Nothing, "Lines: 5")
+        f.tvServer.SelectedNode = svrNode.Nodes(0)
+        f.mnuDownload.PerformClick()
+        showGroup(f, svrNode, 2)
+        Dim longItem As ArticleItem = storedArticle("long " & tag)
+        Assert.Null(DBOper.getBodyFromArticle(longItem.articleId))
+        Assert.Equal("one line", DBOper.getBodyFromArticle(storedArticle("short " & tag).articleId))
+
+        For Each node As TreeNode In f.tvThread.Nodes
+            If node.Text = "long " & tag Then f.tvThread.SelectedNode = node
+        Next
+        Assert.Contains("3" & vbLf & "4" & vbLf & "5", f.rtbArticle.Text.Replace(vbCr, ""))
+        Assert.StartsWith("1" & vbCrLf & "2", DBOper.getBodyFromArticle(longItem.articleId))
+        f.Close()
+    End Sub
+    ''' <summary>
+    ''' Stores an article in misc.test and returns its id.
+    ''' </summary>
+    Private Function seed(ByVal subject As String, ByVal from As String, ByVal daysAgo As Integer, ByVal parentId As Integer, ByVal body As String, Optional ByVal messageId As String = Nothing) As Integer
+        If messageId Is Nothing Then messageId = "<" & Guid.NewGuid().ToString("N") & "@talmezo.test>"
+        Dim sid As Integer = CType(DBOper.getServers(Nothing)(0), ServerItem).serverId
+        DBOper.addArticle(messageId, body, from, groupId("misc.test"), DateTime.Now.AddDays(-daysAgo), parentId, sid, subject)
+        Return storedArticle(subject).articleId
+    End Function
+
+    Private Function texts(ByVal nodes As TreeNodeCollection) As String
+        Dim s As String = ""
+        For Each node As TreeNode In nodes
+            s &= node.Text & "(" & texts(node.Nodes) & ")"
+        Next
+        Return s
+    End Function
+
+    <Fact>
+    Public Sub ArticleViewShowsTheFieldsSwitchedOnInTheirColours()
+        freshStore()
+        Config.instant.isShowDate = False
+        Config.instant.isShowReplyto = True
+        Config.instant.colorReplyto = Color.Blue.ToArgb
+        Dim f As FormMain = startMain()
+        Dim svrNode As TreeNode = addInn(f)
+        Dim messageId As String = postRaw("misc.test", "colours", "the body", Nothing, "Reply-To: answer@talmezo.test")
+        seed("colours", "Tester <tester@talmezo.test>", 0, 0, "the body", messageId)
+        showGroup(f, svrNode, 1)
+        f.tvThread.SelectedNode = f.tvThread.Nodes(0)
+        Dim text As String = f.rtbArticle.Text
+        Assert.StartsWith("Subject: colours", text)
+        Assert.Contains("From: Tester <tester@talmezo.test>", text)
+        Assert.DoesNotContain("Date:", text)
+        Assert.Contains("the body", text)
+        Dim replyTo As Integer = text.IndexOf("Reply-To: answer@talmezo.test")
+        Assert.True(replyTo > 0)
+        f.rtbArticle.Select(replyTo, 5)
+        Assert.Equal(Color.Blue.ToArgb, f.rtbArticle.SelectionColor.ToArgb)
+        f.rtbArticle.Select(0, 5)
+        Assert.Equal(Color.Red.ToArgb, f.rtbArticle.SelectionColor.ToArgb)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ThreadsAreSortedAsChosenInTheMenu()
+        freshStore()
+        Dim f As FormMain = startMain()
+        Dim svrNode As TreeNode = addInn(f)
+        Dim b As Integer = seed("b", "x", 3, 0, "x")
+        seed("a", "z", 2, 0, "x")
+        seed("c", "y", 1, 0, "x")
+        seed("Re: b2", "y", 1, b, "x")
+        seed("Re: b1", "x", 2, b, "x")
+        showGroup(f, svrNode, 5)
+        Assert.Equal("c()a()b(Re: b2()Re: b1())", texts(f.tvThread.Nodes))
+        f.mnuSortSubject.PerformClick()
+        Assert.Equal("c()b(Re: b2()Re: b1())a()", texts(f.tvThread.Nodes))
+        f.mnuSortAsc.PerformClick()
+        Assert.Equal("a()b(Re: b1()Re: b2())c()", texts(f.tvThread.Nodes))
+        f.mnuSortAuthor.PerformClick()
+        Assert.Equal("b(Re: b1()Re: b2())c()a()", texts(f.tvThread.Nodes))
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub FindSelectsTheNextMatchAndSaysWhenThereIsNone()
+        freshStore()
+        Dim f As FormMain = startMain()
+        Dim svrNode As TreeNode = addInn(f)
+        seed("first news", "x", 3, 0, "x")
+        seed("second", "x", 2, 0, "x")
+        seed("third news", "x", 1, 0, "x")
+        showGroup(f, svrNode, 3)
+        f.tvThread.SelectedNode = f.tvThread.Nodes(0)
+        whenShown(Of FindForm)(Sub(ff)
+                                   ff.txtSearch.Text = "NEWS"
+                                   ff.chkSearchWholeWord.Checked = False
+                                   ff.Close()
+                               End Sub)
+        f.mnuFind.PerformClick()
+        Assert.Equal("first news", f.tvThread.SelectedNode.Text)
+        Dim notFound = answerMessageBox(DialogResult.OK)
+        f.mnuFindNext.PerformClick()
+        Assert.Equal(Constant.Search_Not_Found, notFound())
+        Assert.Equal("first news", f.tvThread.SelectedNode.Text)
+        Config.instant.isSearchMatchCase = True
+        f.tvThread.SelectedNode = f.tvThread.Nodes(2)
+        notFound = answerMessageBox(DialogResult.OK)
+        Config.instant.isSearchDown = False
+        f.mnuFindNext.PerformClick()
+        Assert.Equal(Constant.Search_Not_Found, notFound())
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub DeleteThreadRemovesTheWholeThreadAfterTheWarning()
+        freshStore()
+        Dim f As FormMain = startMain()
+        Dim svrNode As TreeNode = addInn(f)
+        Dim top As Integer = seed("top", "x", 3, 0, "x")
+        Dim middle As Integer = seed("Re: top", "x", 2, top, "x")
+        seed("Re: Re: top", "x", 1, middle, "x")
+        seed("other", "x", 1, 0, "x")
+        showGroup(f, svrNode, 4)
+        f.tvThread.SelectedNode = f.tvThread.Nodes(1).Nodes(0).Nodes(0)
+        Assert.Equal("Re: Re: top", f.tvThread.SelectedNode.Text)
+        Dim warning = answerMessageBox(DialogResult.Yes)
+        f.mnuDelThread.PerformClick()
+        Assert.Equal(Constant.Warning_Delete_thread, warning())
+        Assert.Equal("other()", texts(f.tvThread.Nodes))
+        Assert.Equal(1, DBOper.getArticles(Nothing).Count)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ArticleIsSavedToAFileAndShownInRot13()
+        freshStore()
+        Config.instant.saveFileDir = Path.GetTempPath()
+        Dim f As FormMain = startMain()
+        Dim svrNode As TreeNode = addInn(f)
+        seed("What? <News>", "x", 0, 0, "Hello World")
+        showGroup(f, svrNode, 1)
+        f.tvThread.SelectedNode = f.tvThread.Nodes(0)
+        f.mnuSaveFile.PerformClick()
+        Dim saved As String = File.ReadAllText(Path.Combine(Path.GetTempPath(), "What News.txt"))
+        Assert.StartsWith("Subject: What? <News>" & vbCrLf & "From: x" & vbCrLf & "Newsgroup: misc.test", saved)
+        Assert.EndsWith(vbCrLf & vbCrLf & "Hello World", saved)
+
+        f.mnuROT13.PerformClick()
+        Assert.StartsWith("Subject: What? <News>", f.rtbArticle.Text)
+        Assert.EndsWith("Uryyb Jbeyq", f.rtbArticle.Text)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub HardwareButtonsMoveToThePreviousAndNextArticle()
+        freshStore()
+        Dim f As FormMain = startMain()
+        Dim svrNode As TreeNode = addInn(f)
+        Dim a As Integer = seed("a", "x", 2, 0, "x")
+        seed("Re: a", "x", 1, a, "x")
+        seed("b", "x", 1, 0, "x")
+        showGroup(f, svrNode, 3)
+        f.tvThread.SelectedNode = f.tvThread.Nodes(0)
+        Dim hwnd As IntPtr = CType(GetType(FormMain).GetField("btnWindow", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), ButtonMessageWindow).Hwnd
+        Dim press As Action(Of KeysHardware) = Sub(key)
+                                                   Dim m As Microsoft.WindowsCE.Forms.Message = Microsoft.WindowsCE.Forms.Message.Create(hwnd, ButtonMessageWindow.WM_HOTKEY, New IntPtr(key), IntPtr.Zero)
+                                                   Microsoft.WindowsCE.Forms.MessageWindow.SendMessage(m)
+                                               End Sub
+        Assert.Equal("b", f.tvThread.SelectedNode.Text)
+        press(KeysHardware.Hardware2)
+        Assert.Equal("a", f.tvThread.SelectedNode.Text)
+        press(KeysHardware.Hardware2)
+        Assert.Equal("Re: a", f.tvThread.SelectedNode.Text)
+        press(KeysHardware.Hardware1)
+        press(KeysHardware.Hardware1)
+        Assert.Equal("b", f.tvThread.SelectedNode.Text)
         f.Close()
     End Sub
 End Class

@@ -95,4 +95,70 @@ Public Module Support
         timer.Start()
         Return Function() text
     End Function
+
+    Public Function startMain() As FormMain
+        Dim f As New FormMain
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    ''' <summary>
+    ''' A stored server on the INN reader port with misc.test subscribed; returns its tree node.
+    ''' </summary>
+    Public Function addInn(ByVal f As FormMain) As TreeNode
+        DBOper.addServer("inn", Host, OpenPort, "", "", "me@talmezo.test", "Me", "sig")
+        Dim si As ServerItem = CType(DBOper.getServers(Nothing)(0), ServerItem)
+        DBOper.addGroup("misc.test", True, si.serverId)
+        DBOper.updateGroupSubed(si.serverId, "misc.test", True)
+        Dim node As New TreeNode(si.serverName)
+        node.Tag = si
+        node.Nodes.Add("misc.test").Tag = DBOper.getGroups(Nothing)(0)
+        f.tvServer.Nodes.Add(node)
+        Return node
+    End Function
+
+    Public Function groupId(ByVal name As String) As Integer
+        Return CType(DBOper.getGroups(" where groupname = ?", name)(0), GroupItem).groupId
+    End Function
+
+    ''' <summary>
+    ''' The highest article number the server has in misc.test now.
+    ''' </summary>
+    Public Function highMark() As Integer
+        Dim s As New Session(Host, OpenPort)
+        s.forceStart()
+        Dim ids As New ArrayList
+        s.getAllArticleIDs("misc.test", ids, 0)
+        s.close()
+        If ids.Count = 0 Then Return 0
+        Return CInt(ids(ids.Count - 1))
+    End Function
+
+    ''' <summary>
+    ''' Selects misc.test once the saving threads have stored count articles in it.
+    ''' </summary>
+    Public Sub showGroup(ByVal f As FormMain, ByVal svrNode As TreeNode, ByVal count As Integer)
+        Dim until As DateTime = DateTime.Now.AddSeconds(10)
+        While DBOper.getArticles(" where groupid = ?", groupId("misc.test")).Count < count AndAlso DateTime.Now < until
+            Threading.Thread.Sleep(100)
+        End While
+        f.tvServer.SelectedNode = svrNode
+        f.tvServer.SelectedNode = svrNode.Nodes(0)
+    End Sub
+
+    Public Function storedArticle(ByVal subject As String) As ArticleItem
+        Return CType(DBOper.getArticles(" where subject = ?", subject)(0), ArticleItem)
+    End Function
+
+    ''' <summary>
+    ''' Stores an article in misc.test and returns its id.
+    ''' </summary>
+    Public Function seed(ByVal subject As String, ByVal from As String, ByVal daysAgo As Integer, ByVal parentId As Integer, ByVal body As String, Optional ByVal messageId As String = Nothing) As Integer
+        If messageId Is Nothing Then messageId = "<" & Guid.NewGuid().ToString("N") & "@talmezo.test>"
+        Dim sid As Integer = CType(DBOper.getServers(Nothing)(0), ServerItem).serverId
+        DBOper.addArticle(messageId, body, from, groupId("misc.test"), DateTime.Now.AddDays(-daysAgo), parentId, sid, subject)
+        Return storedArticle(subject).articleId
+    End Function
+
 End Module

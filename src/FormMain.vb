@@ -96,8 +96,12 @@ Public Class FormMain
         Next
     End Sub
 
+    ''' <summary>
+    ''' The class name is empty rather than Nothing: Mono cannot hand a Nothing string to a
+    ''' Declare'd function, and coredll's stand-in matches by title alone.
+    ''' </summary>
     Private Sub mnuMin_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuMin.Click
-        WindowUtil.ShowWindow(WindowUtil.FindWindow(Nothing, Constant.mainFormName), WindowUtil.SW_MINIMIZE)
+        WindowUtil.ShowWindow(WindowUtil.FindWindow("", Constant.mainFormName), WindowUtil.SW_MINIMIZE)
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuClose.Click

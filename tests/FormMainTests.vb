@@ -336,4 +336,139 @@ Public Class FormMainTests
         Assert.Equal("b", f.tvThread.SelectedNode.Text)
         f.Close()
     End Sub
+    <Fact>
+    Public Sub OptionsKeepTheReplyToColourAndTakeNewFontsAndFields()
+        freshStore()
+        Dim f As FormMain = startMain()
+        Dim svrNode As TreeNode = addInn(f)
+        seed("options", "x", 0, 0, "x")
+        showGroup(f, svrNode, 1)
+        f.tvThread.SelectedNode = f.tvThread.Nodes(0)
+        whenShown(Of OptionForm)(Sub(o)
+                                     whenShown(Function(d) d.GetType().Name = "DialogForm",
+                                               Sub(d)
+                                                   CType(GetType(OptionForm).GetField("cd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(o), ColorDialog).Color = Color.Blue
+                                                   d.DialogResult = DialogResult.OK
+                                               End Sub)
+                                     GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(o.pnlColorReplyto, New Object() {EventArgs.Empty})
+                                     Assert.Equal(Color.Blue.ToArgb, o.pnlColorReplyto.BackColor.ToArgb)
+                                     Assert.Equal(Color.Black.ToArgb, o.pnlColorDate.BackColor.ToArgb)
+                                     o.chkShowReplyto.Checked = True
+                                     o.cbFontSizeSvrGroup.SelectedItem = "10"
+                                     o.cbFontSizeArticle.SelectedItem = "12"
+                                     o.Close()
+                                 End Sub)
+        f.mnuOption.PerformClick()
+        Assert.Equal(CLng(Color.Blue.ToArgb), Config.instant.colorReplyto)
+        Assert.Equal(CLng(Color.Black.ToArgb), Config.instant.colorDate)
+        Assert.Equal(12, CInt(f.rtbArticle.Font.Size))
+        Assert.Contains("Reply-To: ", f.rtbArticle.Text)
+        Assert.Contains("fontSizeArticle=12", File.ReadAllText(IniFile))
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub RegistrationRefusesACodeThatIsNotTheDevicesOwn()
+        freshStore()
+        Dim owner As Byte() = New Byte(79) {}
+        Text.Encoding.Unicode.GetBytes("Test Owner").CopyTo(owner, 0)
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("ControlPanel\Owner").SetValue("Owner", owner)
+        Try
+            Dim f As FormMain = startMain()
+            whenShown(Of RegForm)(Sub(r)
+                                      Assert.Equal("Test Owner", r.lblOwnerName.Text)
+                                      Assert.Equal(UserInfo.genUserSN(Util.getCurrentEncoding.GetBytes("Test Owner")), r.txtSerial.Text)
+                                      r.txtRegister.Text = "000000"
+                                      r.btnReg.PerformClick()
+                                      Assert.Equal("This is a unregister copy!", r.lblThank.Text)
+                                      r.Close()
+                                  End Sub)
+            f.mnuReg.PerformClick()
+            Assert.False(FormMain.isRegister)
+            Assert.Null(Config.instant.registerCode)
+            f.Close()
+        Finally
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("ControlPanel\Owner")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AboutOpens()
+        freshStore()
+        Dim f As FormMain = startMain()
+        Dim shown As Boolean = False
+        whenShown(Of AboutForm)(Sub(a)
+                                    shown = True
+                                    a.Close()
+                                End Sub)
+        f.mnuAbout.PerformClick()
+        Assert.True(shown)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ServerFormWarnsOfEachEmptyFieldWhileItsWarningIsOn()
+        freshStore()
+        Dim f As FormMain = startMain()
+        Dim warnings As New ArrayList
+        whenShown(Of ServerForm)(Sub(s)
+                                     s.txtServerAddress.Text = Host
+                                     Dim warned = answerMessageBox(DialogResult.No)
+                                     s.Close()
+                                     warnings.Add(warned())
+                                     Assert.True(s.Visible)
+                                     s.txtServerName.Text = "inn"
+                                     warned = answerMessageBox(DialogResult.Yes)
+                                     s.Close()
+                                     warnings.Add(warned())
+                                 End Sub)
+        f.mnuAddSvr.PerformClick()
+        Assert.Equal(Constant.ServerName_Need & Constant.NewLine & Constant.Warning_Close_Without_Save, warnings(0))
+        Assert.Equal(Constant.Email_Need & Constant.NewLine & Constant.Warning_Close_Without_Save, warnings(1))
+        Assert.Equal(0, DBOper.getServers(Nothing).Count)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub EditMenuCutsCopiesAndPastesBetweenBoxes()
+        freshStore()
+        Config.instant.isWarnAbandonNewSvr = False
+        Dim f As FormMain = startMain()
+        whenShown(Of ServerForm)(Sub(s)
+                                     Assert.Same(FormMain.cmEdit, s.txtServerName.ContextMenu)
+                                     s.txtServerName.Text = "copied"
+                                     s.txtServerName.Focus()
+                                     s.txtServerName.SelectAll()
+                                     FormMain.cmEdit.MenuItems(1).PerformClick()
+                                     s.txtNickname.Focus()
+                                     FormMain.cmEdit.MenuItems(2).PerformClick()
+                                     Assert.Equal("copied", s.txtNickname.Text)
+                                     s.txtEmail.Text = "cut me"
+                                     s.txtEmail.Focus()
+                                     s.txtEmail.SelectAll()
+                                     FormMain.cmEdit.MenuItems(0).PerformClick()
+                                     Assert.Equal("", s.txtEmail.Text)
+                                     s.txtNickname.Focus()
+                                     s.txtNickname.SelectAll()
+                                     FormMain.cmEdit.MenuItems(2).PerformClick()
+                                     Assert.Equal("cut me", s.txtNickname.Text)
+                                     s.Close()
+                                 End Sub)
+        f.mnuAddSvr.PerformClick()
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub MinimizeFindsTheMainWindowAndCloseSavesOptionsAndClosesSessions()
+        freshStore()
+        Dim f As FormMain = startMain()
+        Dim si As ServerItem = CType(addInn(f).Tag, ServerItem)
+        Assert.Equal(Errs.OK, si.session.forceStart())
+        Assert.NotEqual(IntPtr.Zero, WindowUtil.FindWindow("", Constant.mainFormName))
+        f.mnuMin.PerformClick()
+        Config.instant.sortBy = Constant.sortByAuthor
+        f.mnuClose.PerformClick()
+        Assert.False(si.session.isConnected)
+        Assert.Contains("sortBy=" & Constant.sortByAuthor, File.ReadAllText(IniFile))
+    End Sub
 End Class

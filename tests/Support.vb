@@ -58,16 +58,16 @@ Public Module Support
     End Function
 
     ''' <summary>
-    ''' Runs answer on the next form of type T that opens, inside its own message loop.
+    ''' Runs answer on the next form that opens and fits, inside that form's message loop.
     ''' </summary>
-    Public Sub whenShown(Of T As Form)(ByVal answer As Action(Of T))
+    Public Sub whenShown(ByVal fits As Func(Of Form, Boolean), ByVal answer As Action(Of Form))
         Dim timer As New Timer()
         timer.Interval = 50
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms
-                                       If TypeOf f Is T AndAlso f.Visible Then
+                                       If f.Visible AndAlso fits(f) Then
                                            timer.Stop()
-                                           answer(CType(f, T))
+                                           answer(f)
                                            Return
                                        End If
                                    Next
@@ -75,24 +75,20 @@ Public Module Support
         timer.Start()
     End Sub
 
+    Public Sub whenShown(Of T As Form)(ByVal answer As Action(Of T))
+        whenShown(Function(f) TypeOf f Is T, Sub(f) answer(CType(f, T)))
+    End Sub
+
     ''' <summary>
-    ''' Answers the next message box and returns its text once it has been shown.
+    ''' Answers the next message box and gives its text once it has been shown.
     ''' </summary>
     Public Function answerMessageBox(ByVal result As DialogResult) As Func(Of String)
         Dim text As String = Nothing
-        Dim timer As New Timer()
-        timer.Interval = 50
-        AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
-                                       If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
-                                           timer.Stop()
-                                           text = CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
-                                           f.DialogResult = result
-                                           Return
-                                       End If
-                                   Next
-                               End Sub
-        timer.Start()
+        whenShown(Function(f) f.GetType().Name = "MessageBoxForm",
+                  Sub(f)
+                      text = CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+                      f.DialogResult = result
+                  End Sub)
         Return Function() text
     End Function
 

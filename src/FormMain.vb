@@ -250,6 +250,8 @@ Public Class FormMain
         rtbArticle.AppendText(Constant.NewLine)
         bodyStart = rtbArticle.TextLength
         If Not body Is Nothing Then rtbArticle.AppendText(body)
+        rtbArticle.SelectionStart = 0
+        rtbArticle.ScrollToCaret()
     End Sub
 
     Private Sub appendField(ByVal isShow As Boolean, ByVal name As String, ByVal value As String, ByVal color As Long)

@@ -112,10 +112,14 @@ Public Class PostFormTests
         Dim listed As Integer = 0
         whenShown(Of PostSaveForm)(Sub(l)
                                        listed = l.lvArticle.Items.Count
+                                       l.lvArticle.Items(0).Selected = True
+                                       l.lvArticle.Items(0).Focused = True
+                                       l.mnuDelSavePostArticle.PerformClick()
                                        l.Close()
                                    End Sub)
         f.mnuPosted.PerformClick()
         Assert.Equal(1, listed)
+        Assert.Equal(0, saved(PostForm.Status_Posted).Count)
 
         Config.instant.isSavePostedArticle = False
         f.tvServer.SelectedNode = svrNode.Nodes(0)
@@ -124,8 +128,8 @@ Public Class PostFormTests
                                    p.mnuSend.PerformClick()
                                End Sub)
         f.mnuNewArticle.PerformClick()
-        Assert.Equal(1, saved(PostForm.Status_Posted).Count)
-        Assert.Equal(0, saved(PostForm.Status_Saved).Count)
+        Assert.NotNull(findOnServer(from, subject & " again", Nothing))
+        Assert.Equal(0, DBOper.getSaveArticle(Nothing).Count)
         f.Close()
     End Sub
 

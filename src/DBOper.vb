@@ -1284,6 +1284,7 @@ Public Class DBOper
 
         Return hash
     End Function
+
     ''' <summary>
     ''' Binds each value to the next ? of the command, in order.
     ''' </summary>

@@ -149,6 +149,9 @@ Public Class FormMainTests
         DBOper.updateGroupMaxSvrArticleId(highMark(), groupId("misc.test"))
         Dim tag As String = Guid.NewGuid().ToString("N")
         Dim parent As String = postRaw("misc.test", "thread " & tag, "parent body")
+        f.tvServer.SelectedNode = svrNode
+        f.mnuDownload.PerformClick()
+        showGroup(f, svrNode, 1)
         postRaw("misc.test", "Re: thread " & tag, "reply body", parent)
         f.tvServer.SelectedNode = svrNode
         f.mnuDownload.PerformClick()

@@ -151,6 +151,7 @@ Public Class DLStatusForm
         Dim beginTime As DateTime = DateTime.Now
         Dim articleid As Long = beginTime.Ticks()
         If (serverItem.session.forceStart() <> Errs.OK) Then
+            Me.Invoke(New EventHandler(AddressOf closeForm))
             Return -1
         End If
         For Each gi In downloadGroups

@@ -150,6 +150,7 @@ Public Class FormMain
     Private Sub fillThreads()
         tvThread.BeginUpdate()
         tvThread.Nodes.Clear()
+        tvThread.SelectedNode = Nothing
         rtbArticle.Clear()
         If Not curGroup Is Nothing Then
             Dim nodes As New Hashtable
@@ -303,6 +304,7 @@ Public Class FormMain
             Dim si As ServerItem = CType(svrNode.Tag, ServerItem)
             Dim frm As New DLStatusForm(DLStatusForm.Status_Download_GroupList, si, DBOper.getGroups(" where serverid = ?", si.serverId))
             frm.ShowDialog()
+            si.lastCheck = CType(DBOper.getServers(" where serverid = ?", si.serverId)(0), ServerItem).lastCheck
         End If
     End Sub
 
@@ -450,6 +452,7 @@ Public Class FormMain
         If tvThread.SelectedNode Is Nothing Then Return
         If Config.instant.isWarnDelThread AndAlso Helper.waringBox(Constant.Warning_Delete_thread) = DialogResult.No Then Return
         Helper.deleteThread(Util.getTopNode(tvThread.SelectedNode))
+        tvThread.SelectedNode = Nothing
         rtbArticle.Clear()
     End Sub
 

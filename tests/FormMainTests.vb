@@ -142,6 +142,59 @@ Public Class FormMainTests
         f.Close()
     End Sub
     <Fact>
+    Public Sub FindNewGroupsAfterTheGroupListAsksFromTheTimeItStored()
+        freshStore()
+        Dim f As FormMain = startMain()
+        Dim svrNode As TreeNode = addInn(f)
+        f.tvServer.SelectedNode = svrNode
+        answerMessageBox(DialogResult.Yes)
+        f.mnuGetGroups.PerformClick()
+        Dim made As String = "misc.new" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        ctlinnd("newgroup " & made & " y tester")
+        Dim offered As New ArrayList
+        answerMessageBox(DialogResult.Yes)
+        whenShown(Of SubForm)(Sub(s)
+                                  For Each item As ListViewItem In s.lstUnsub.Items
+                                      offered.Add(item.Text)
+                                  Next
+                                  s.Close()
+                              End Sub)
+        f.mnuFindNewGroups.PerformClick()
+        ctlinnd("rmgroup " & made)
+        Assert.Equal(New String() {made}, offered.ToArray(GetType(String)))
+        Assert.Equal(1, DBOper.getGroups(" where groupname = ?", made).Count)
+        Assert.Equal(1, DBOper.getGroups(" where groupname = 'misc.demo'").Count)
+        f.Close()
+    End Sub
+
+    Private Sub ctlinnd(ByVal command As String)
+        Diagnostics.Process.Start("su", "news -s /bin/sh -c ""/usr/lib/news/bin/ctlinnd " & command & " >/dev/null""").WaitForExit()
+    End Sub
+
+    <Fact>
+    Public Sub DownloadThatCannotLogInClosesItsDialog()
+        freshStore()
+        Dim f As FormMain = startMain()
+        DBOper.addServer("auth", Host, AuthPort, "tester", "wrong", "me@talmezo.test", "Me", "sig")
+        Dim svrNode As New TreeNode("auth")
+        svrNode.Tag = DBOper.getServers(Nothing)(0)
+        f.tvServer.Nodes.Add(svrNode)
+        f.tvServer.SelectedNode = svrNode
+        Dim deadline As DateTime = DateTime.Now.AddSeconds(30)
+        Dim closedByTest As Boolean = False
+        Dim t As Timer = whenShown(Function(d) TypeOf d Is DLStatusForm AndAlso DateTime.Now > deadline,
+                                   Sub(d)
+                                       closedByTest = True
+                                       d.Close()
+                                   End Sub)
+        f.mnuDownload.PerformClick()
+        t.Stop()
+        Assert.False(closedByTest)
+        Assert.False(CType(svrNode.Tag, ServerItem).session.isConnected)
+        f.Close()
+    End Sub
+
+    <Fact>
     Public Sub DownloadedRepliesStandUnderTheirParent()
         freshStore()
         Dim f As FormMain = startMain()
@@ -275,6 +328,34 @@ Public Class FormMainTests
     End Sub
 
     <Fact>
+    Public Sub AnotherGroupLeavesNoArticleToReplyToOrSearchFrom()
+        freshStore()
+        Dim f As FormMain = startMain()
+        Dim svrNode As TreeNode = addInn(f)
+        Dim si As ServerItem = CType(svrNode.Tag, ServerItem)
+        DBOper.addGroup("misc.demo", True, si.serverId)
+        svrNode.Nodes.Add("misc.demo").Tag = DBOper.getGroups(" where groupname = 'misc.demo'")(0)
+        Dim top As Integer = seed("top", "x", 2, 0, "x")
+        seed("Re: top", "x", 1, top, "x")
+        DBOper.addArticle("<demo@talmezo.test>", "x", "x", groupId("misc.demo"), DateTime.Now, 0, si.serverId, "demo")
+        showGroup(f, svrNode, 2)
+        f.tvThread.SelectedNode = f.tvThread.Nodes(0).Nodes(0)
+        f.tvServer.SelectedNode = svrNode.Nodes(1)
+        Dim replied As Boolean = False
+        Dim t As Timer = whenShown(Of PostForm)(Sub(p)
+                                                     replied = True
+                                                     p.Close()
+                                                 End Sub)
+        f.mnuReply.PerformClick()
+        t.Stop()
+        Assert.False(replied)
+        Config.instant.searchText = "demo"
+        f.mnuFindNext.PerformClick()
+        Assert.Equal("demo", f.tvThread.SelectedNode.Text)
+        f.Close()
+    End Sub
+
+    <Fact>
     Public Sub DeleteThreadRemovesTheWholeThreadAfterTheWarning()
         freshStore()
         Dim f As FormMain = startMain()
@@ -291,6 +372,9 @@ Public Class FormMainTests
         Assert.Equal(Constant.Warning_Delete_thread, warning())
         Assert.Equal("other()", texts(f.tvThread.Nodes))
         Assert.Equal(1, DBOper.getArticles(Nothing).Count)
+        Config.instant.searchText = "other"
+        f.mnuFindNext.PerformClick()
+        Assert.Equal("other", f.tvThread.SelectedNode.Text)
         f.Close()
     End Sub
 

@@ -58,9 +58,10 @@ Public Module Support
     End Function
 
     ''' <summary>
-    ''' Runs answer on the next form that opens and fits, inside that form's message loop.
+    ''' Runs answer on the next form that opens and fits, inside that form's message loop; stopping
+    ''' the timer that it gives takes the answer back.
     ''' </summary>
-    Public Sub whenShown(ByVal fits As Func(Of Form, Boolean), ByVal answer As Action(Of Form))
+    Public Function whenShown(ByVal fits As Func(Of Form, Boolean), ByVal answer As Action(Of Form)) As Timer
         Dim timer As New Timer()
         timer.Interval = 50
         AddHandler timer.Tick, Sub()
@@ -73,11 +74,12 @@ Public Module Support
                                    Next
                                End Sub
         timer.Start()
-    End Sub
+        Return timer
+    End Function
 
-    Public Sub whenShown(Of T As Form)(ByVal answer As Action(Of T))
-        whenShown(Function(f) TypeOf f Is T, Sub(f) answer(CType(f, T)))
-    End Sub
+    Public Function whenShown(Of T As Form)(ByVal answer As Action(Of T)) As Timer
+        Return whenShown(Function(f) TypeOf f Is T, Sub(f) answer(CType(f, T)))
+    End Function
 
     ''' <summary>
     ''' Answers the next message box and gives its text once it has been shown.

@@ -149,6 +149,7 @@ Public Class FormMainTests
         f.tvServer.SelectedNode = svrNode
         answerMessageBox(DialogResult.Yes)
         f.mnuGetGroups.PerformClick()
+        Threading.Thread.Sleep(1000)
         Dim made As String = "misc.new" & Guid.NewGuid().ToString("N").Substring(0, 8)
         ctlinnd("newgroup " & made & " y tester")
         Dim offered As New ArrayList

@@ -134,7 +134,8 @@ Public Class DLStatusForm
             End If
             ' The server record is rewritten with the current time once the session starts,
             ' whether or not the group listing succeeded.
-            DBOper.updateServer(si.serverId, si.serverName, si.session.getHostAddress, si.session.getPort, si.session.userName, si.session.passwd, si.email, si.userDisplayName, si.signature, System.DateTime.Now)
+            si.lastCheck = System.DateTime.Now
+            DBOper.updateServer(si.serverId, si.serverName, si.session.getHostAddress, si.session.getPort, si.session.userName, si.session.passwd, si.email, si.userDisplayName, si.signature, si.lastCheck)
             groups.Clear()
             groups = Nothing
         End If

@@ -304,7 +304,6 @@ Public Class FormMain
             Dim si As ServerItem = CType(svrNode.Tag, ServerItem)
             Dim frm As New DLStatusForm(DLStatusForm.Status_Download_GroupList, si, DBOper.getGroups(" where serverid = ?", si.serverId))
             frm.ShowDialog()
-            si.lastCheck = CType(DBOper.getServers(" where serverid = ?", si.serverId)(0), ServerItem).lastCheck
         End If
     End Sub
 

@@ -8,26 +8,26 @@ Public Class AdoceUtil
 
     <DllImport("coredll.dll")> _
         Public Shared Function CeMountDBVol( _
-            ByVal pGUID As Guid, _
+            ByRef pGUID As Guid, _
             ByVal lpszVol As String, _
             ByVal dwFlags As Int32) _
         As Int32
     End Function
 
     <DllImport("coredll.dll")> _
-    Public Shared Function CeFlushDBVol(ByVal pGUID As Guid) As Int32
+    Public Shared Function CeFlushDBVol(ByRef pGUID As Guid) As Int32
     End Function
 
     <DllImport("coredll.dll")> _
-    Public Shared Function CeUnmountDBVol(ByVal pGUID As Guid) As Int32
+    Public Shared Function CeUnmountDBVol(ByRef pGUID As Guid) As Int32
     End Function
 
     ' Create and mount a database on a volume of the Windows CE-based 
     ' device or emulator.
     <DllImport("coredll.dll")> _
     Public Shared Function CeCreateDatabaseEx2( _
-        ByVal pguid As Guid, _
-        ByRef pInfo As CEDBASEINFOEX _
+        ByRef pguid As Guid, _
+        ByVal pInfo As CEDBASEINFOEX _
         ) As Int32
     End Function
 

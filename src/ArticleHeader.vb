@@ -100,9 +100,9 @@ Public Class ArticleHeader
             aLine = DirectCast(response.Item(i), String)
             ' Blank lines and the "." terminator are skipped.
             If (Not Util.isBlankOrNull(aLine)) AndAlso (0 <> aLine.CompareTo(".")) Then
-                ' A line starting with a space continues the previous field and is appended with
-                ' its leading space kept.
-                If (aLine.StartsWith(" ")) Then
+                ' A line starting with a space or a tab continues the previous field and is
+                ' appended with its leading white space kept.
+                If (aLine.StartsWith(" ") OrElse aLine.StartsWith(vbTab)) Then
                     fieldValue = getFieldValue(fieldName)
                     If (fieldValue <> Nothing) Then
                         fieldValue += aLine

@@ -123,7 +123,13 @@ Public Class Clipboard
                     If Not retVal.Equals(IntPtr.Zero) Then
                         result = True
                     End If
+                Else
+                    ' The clipboard did not take the text, so its memory is still ours to free.
+                    Marshal.FreeHGlobal(handle)
+                    Clipboard.CloseClipboard()
                 End If
+            Else
+                Clipboard.CloseClipboard()
             End If
         End If
         ' False tells the caller the clipboard may not hold the text.

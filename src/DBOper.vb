@@ -1,8 +1,11 @@
 Imports System.Data.SqlServerCe
+Imports System.Runtime.CompilerServices
 
 ''' <summary>
 ''' Shared data access over a single SQL Server CE connection. Most methods swallow SqlCeException
-''' and report failure as False, 0, Nothing or a short or empty list rather than throwing.
+''' and report failure as False, 0, Nothing or a short or empty list rather than throwing. Every
+''' method that uses the connection is synchronized, so one thread at a time runs them and no
+''' thread renews the connection under another's command or reader.
 ''' </summary>
 Public Class DBOper
 
@@ -89,6 +92,7 @@ Public Class DBOper
     ''' Loads every server matching whereSql into ServerItem objects, each with a Session for its
     ''' host.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function getServers(ByVal whereSql As String, ByVal ParamArray values() As Object) As ArrayList
         Dim sql As String = "select serverid, serverhost, servername, serverport,loginname,loginpwd,allowpost,email,nickname,signature,lastcheck from server"
         ' whereSql is appended with no separator, so it must start with a space, e.g. " where
@@ -173,6 +177,7 @@ Public Class DBOper
     ''' Returns False if the insert fails, e.g. when serverName is already used (servername is
     ''' unique).
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function addServer(ByVal serverName As String, ByVal serverHost As String, ByVal port As Integer, ByVal loginName As String, ByVal loginPwd As String, ByVal email As String, ByVal nickname As String, ByVal signature As String) As Boolean
         Dim pass As Boolean = True
         ' A space is appended after email and nickname inside the quotes; getServers trims it on
@@ -226,6 +231,7 @@ Public Class DBOper
     ''' Removes the server, then its groups, then its articles, as three separate statements. A
     ''' failure stops the later ones and leaves the earlier deletes applied.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function deleteServer(ByVal serverId As Integer) As Boolean
         Dim pass As Boolean = True
         Dim sql As String = "delete from server where serverid = " & serverId
@@ -246,6 +252,7 @@ Public Class DBOper
     ''' Returns 0 when no row matches or the query fails; identity values start at 1, so 0 is never
     ''' a real id.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function getServerIdByName(ByVal serverName As String) As Integer
         Dim id As Integer = 0
 
@@ -290,6 +297,7 @@ Public Class DBOper
     ''' <summary>
     ''' Same whereSql rule as getServers: it must start with a space.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function getGroups(ByVal whereSql As String, ByVal ParamArray values() As Object) As ArrayList
         Dim groups As New ArrayList
         Dim sql As String = "select groupid, serverid, groupname, lastactive,allowpost,subed,maxsvrarticleid from newsgroup"
@@ -363,6 +371,7 @@ Public Class DBOper
     ''' <summary>
     ''' Matches the group by server and name, not by groupid.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function updateGroupSubed(ByVal serverId As Integer, ByVal groupName As String, ByVal newSubed As Boolean) As Boolean
         Dim sql As String
         If (newSubed) Then
@@ -383,6 +392,7 @@ Public Class DBOper
     ''' <summary>
     ''' A lastActive of Nothing writes NULL instead of a time.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function updateGroupLastActive(ByVal lastActive As DateTime, ByVal groupId As Integer) As Boolean
         Dim sql As String
         If (lastActive <> Nothing) Then
@@ -400,6 +410,7 @@ Public Class DBOper
         Return result
     End Function
 
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function updateGroupMaxSvrArticleId(ByVal maxSvrArticleId As Integer, ByVal groupId As Integer) As Boolean
 
         Dim sql As String = "update newsgroup set maxsvrarticleid = " & maxSvrArticleId & " where groupid = " & groupId
@@ -416,6 +427,7 @@ Public Class DBOper
     ''' <summary>
     ''' Adds a group as unsubscribed, with maxsvrarticleid 0.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function addGroup(ByVal groupName As String, ByVal allowPost As Boolean, ByVal serverId As Integer) As Boolean
         Dim pass As Boolean = True
         ' A Nothing name, or one longer than the column, is skipped without inserting, and the
@@ -468,6 +480,7 @@ Public Class DBOper
         Return pass
     End Function
 
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function updateServerGroupGeted1(ByVal groupGeted As Char, ByVal serverId As Integer) As Boolean
         Dim sql As String = "update server set groupgeted = '" & groupGeted & "' where serverid = " & serverId
         Dim result As Boolean = True
@@ -484,6 +497,7 @@ Public Class DBOper
     ''' signature, login name and password are bound as parameters; the other fields are inlined
     ''' with quotes doubled.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function updateServer(ByVal serverId As Integer, ByVal serverName As String, ByVal serverHost As String, ByVal port As Integer, ByVal loginName As String, ByVal loginPwd As String, ByVal email As String, ByVal nickname As String, ByVal signature As String, ByVal lastCheck As DateTime) As Boolean
         Dim pass As Boolean = True
         Dim sql As String = "update server set signature=?,loginname=?,loginpwd=?"
@@ -545,6 +559,7 @@ Public Class DBOper
     ''' Returns the articleid whose messageid equals reference, or 0 when none matches or the query
     ''' fails.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function getParentArticleId(ByVal reference As String) As Integer
         Dim id As Integer = 0
 
@@ -594,6 +609,7 @@ Public Class DBOper
     ''' where is appended after a trailing space; a blank or Nothing where returns every article.
     ''' The body is not loaded here.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function getArticles(ByVal where As String, ByVal ParamArray values() As Object) As ArrayList
         Dim articles As New ArrayList
 
@@ -649,6 +665,7 @@ Public Class DBOper
     ''' <summary>
     ''' Returns Nothing when the row is missing, the body is NULL, or the query fails.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function getBodyFromArticle(ByVal articleId As Integer) As String
         Dim body As String
 
@@ -694,6 +711,7 @@ Public Class DBOper
     ''' Deletes the group's articles first, then resets the group. If the delete fails, the group
     ''' keeps its subscription.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function unsubGroup(ByVal groupId As Integer) As Boolean
         Dim pass As Boolean = True
         Dim sqlarticle As String = "delete from article where groupid = " & groupId
@@ -711,6 +729,7 @@ Public Class DBOper
     ''' <summary>
     ''' tableName and where are inlined as given; where follows a space. Returns 0 on failure.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function getCount(ByVal tableName As String, ByVal where As String) As Integer
         Dim sql As String = "select count(*) from " + tableName + " "
         If (Not Util.isBlankOrNull(where)) Then
@@ -754,6 +773,7 @@ Public Class DBOper
     ''' <summary>
     ''' author and messageId are ByRef, so the caller's variables receive the shortened values.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function addArticle(ByRef messageId As String, ByRef body As String, ByRef author As String, ByRef groupId As Integer, ByRef postDate As DateTime, ByRef parentId As Integer, ByRef serverId As Integer, ByRef subject As String) As Boolean
         Dim pass As Boolean = True
 
@@ -834,6 +854,7 @@ Public Class DBOper
     ''' Creates the database file, then the tables, then the indexes. Any SqlCeException, including
     ''' CreateDatabase failing because the file already exists, silently stops the remaining steps.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Public Shared Sub createDb(ByVal dbFile As String)
         Try
             Dim en As New SqlCeEngine("Data Source = " & dbFile)
@@ -882,6 +903,7 @@ Public Class DBOper
     ''' Returns the shared connection, opening a new one when it is missing, closed, broken or due
     ''' for renewal.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function getConnection() As SqlCeConnection
         getConnCount += 1
         If (newsConn) Is Nothing = False Then
@@ -914,6 +936,7 @@ Public Class DBOper
     ''' A Nothing whereSql deletes nothing and returns True. An empty string is not caught here and
     ''' deletes every article.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function deleteArticle(ByVal whereSql As String) As Boolean
         Dim pass As Boolean = True
         If (whereSql Is Nothing) Then
@@ -934,6 +957,7 @@ Public Class DBOper
     ''' <summary>
     ''' Stores an outgoing post. A blank reference or body is stored as NULL.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function addSaveArticle(ByVal reference As String, ByVal body As String, ByVal groupName As String, ByVal postdate As DateTime, ByVal subject As String, ByVal status As Char, ByVal serverId As Integer) As Boolean
         Dim pass As Boolean = True
         Dim sql As String = "insert into savearticle(groupname, postdate,serverid,status,subject,reference,body)  values(?,?,?,?,?,?,?)"
@@ -986,6 +1010,7 @@ Public Class DBOper
         Return pass
     End Function
 
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function deleteSaveArticle(ByVal saveArticleId As Integer) As Boolean
         Dim pass As Boolean = True
         Dim sql As String
@@ -1002,6 +1027,7 @@ Public Class DBOper
     ''' Same whereSql rule as the other readers: it follows a trailing space and is inlined as
     ''' given.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function getSaveArticle(ByVal whereSql As String, ByVal ParamArray values() As Object) As ArrayList
         Dim sql As String = "select savearticleid,postdate,subject,reference,groupname,body,status from savearticle "
         If (Not whereSql Is Nothing) Then
@@ -1062,10 +1088,11 @@ Public Class DBOper
     ''' Runs each column update as its own statement. If one fails, the earlier updates stay
     ''' applied, and any exception makes this return False.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function updateSaveArticle(ByVal saveArticleId As Integer, ByRef body As String, ByVal postdate As DateTime, ByVal subject As String, ByVal status As Char, ByVal groupname As String) As Boolean
         Dim result As Boolean = True
 
-        Dim sqlPostdate As String = "update savearticle set postdate = '" & postdate & "' where saveArticleId = " & saveArticleId
+        Dim sqlPostdate As String = "update savearticle set postdate = '" & SqlCeUtil.getSqlTimeString(postdate) & "' where saveArticleId = " & saveArticleId
         Dim sqlStatus As String = "update savearticle set status = '" & status & "' where saveArticleId = " & saveArticleId
         Dim sqlGroupName As String = "update savearticle set groupname = '" & Replace(groupname, "'", "''") & "' where saveArticleId = " & saveArticleId
 
@@ -1084,6 +1111,7 @@ Public Class DBOper
                 cmSub.Parameters(0).Value = subject
                 cmSub.Prepare()
                 cmSub.ExecuteNonQuery()
+                cmSub.Dispose()
             End If
 
             If Not Util.isBlankOrNull(body) Then
@@ -1095,6 +1123,7 @@ Public Class DBOper
                 cmBody.Parameters(0).Value = body
                 cmBody.Prepare()
                 cmBody.ExecuteNonQuery()
+                cmBody.Dispose()
             End If
         Catch ex As Exception
             result = False
@@ -1107,6 +1136,7 @@ Public Class DBOper
     ''' Rewrites the group's name, flags and maxsvrarticleid by groupid. A lastActive of Nothing
     ''' leaves lastactive unchanged.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function updateGroup(ByVal serverId As Integer, ByVal groupName As String, ByVal lastActive As DateTime, ByVal allowPost As Boolean, ByVal subed As Boolean, ByVal groupId As Integer, ByVal maxSvrArticleId As Integer) As Boolean
         Dim result As Boolean = True
 
@@ -1139,6 +1169,7 @@ Public Class DBOper
     ''' <summary>
     ''' Fills only groupId and groupName in each returned GroupItem.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function getUnsubGroups(ByVal serverId As Integer) As ArrayList
         Dim groups As New ArrayList
         Dim sql As String = "select groupid, groupname from newsgroup where serverid = " & serverId & " and subed = 'n'"
@@ -1179,6 +1210,7 @@ Public Class DBOper
     ''' <summary>
     ''' Returns 0 when the group is missing, the value is NULL, or the query fails.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function getGroupMaxSvrArticleId(ByVal groupId As Integer) As Integer
         Dim sql As String = "select maxsvrarticleid from newsgroup where groupid = " & groupId
         Dim id As Integer = 0
@@ -1220,6 +1252,7 @@ Public Class DBOper
     ''' <summary>
     ''' A blank body updates nothing and still returns True.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function updateArticleBody(ByVal articleId As Integer, ByRef body As String) As Boolean
         Dim result As Boolean = True
 
@@ -1233,6 +1266,7 @@ Public Class DBOper
                 cm.Parameters(0).Value = body
                 cm.Prepare()
                 cm.ExecuteNonQuery()
+                cm.Dispose()
             End If
 
         Catch ex As Exception
@@ -1245,6 +1279,7 @@ Public Class DBOper
     ''' Maps messageid to articleid for one group. Keys are not trimmed, so lookups must use the
     ''' nchar-padded form.
     ''' </summary>
+    <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function getMessageid_Articleid_Hash(ByVal groupId As Integer) As Hashtable
         Dim hash As New Hashtable()
         Dim sql As String = "select articleid, messageid from article where groupid = " + groupId.ToString()

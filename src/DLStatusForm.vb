@@ -156,6 +156,9 @@ Public Class DLStatusForm
             Return -1
         End If
         For Each gi In downloadGroups
+            ' Each group starts with no article fetched, so finishDownload never stores another
+            ' group's article number as this group's high mark.
+            maxSvrArticleId = 0
             If isCanceled Then Exit For
             Dim noncachedArticleLabel As Windows.Forms.Label = New Windows.Forms.Label()
             Dim newArticleIds As ArrayList = New ArrayList()
@@ -201,7 +204,7 @@ Public Class DLStatusForm
                     Dim from As String = ah.getFieldValue(ArticleHeader.FROM)
                     Dim newsSubject As String = ah.getFieldValue(ArticleHeader.SUBJECT)
                     Dim mID As String = ah.getFieldValue(ArticleHeader.MESSAGE_ID)
-                    Dim lines As Integer
+                    Dim lines As Integer = 0
                     If (Util.isBlankOrNull(from)) Then
                         from = Constant.NoAuthor
                     End If

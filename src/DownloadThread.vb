@@ -98,8 +98,10 @@ Public Class DownloadThread
         strStatus = "Downloading articles..."
         strServer = serverItem.serverName
         frm.Invoke(New EventHandler(AddressOf updateGUI))
-        If serverItem.session.forceStart <> Errs.OK Then Return -1
+        If serverItem.session.forceStart <> Errs.OK Then GoTo finishDownload
         For Each gi In downloadGroups
+            ' Nothing is fetched yet for this group, so finishDownload stores no other group's id.
+            newsArticleId = 0
             If isCanceled Then Exit For
             Dim temp As New System.Windows.Forms.Label
             Dim NewArticleIds As ArrayList = New ArrayList
@@ -160,7 +162,7 @@ Public Class DownloadThread
                     If DateTime.Compare(newsDate, Nothing) = 0 Then
                         newsDate = Nothing
                     End If
-                    Dim iLines As Int32
+                    Dim iLines As Int32 = 0
                     If Config.instant.isDownloadArticleBody Then
                         ' A bad Lines value is ignored rather than stopping the download.
                         Try

@@ -59,8 +59,9 @@ Public Class EditUtil
                 Dim p1 As String = src.Text.Substring(0, firstMatch)
                 Dim p2 As String = src.Text.Substring(firstMatch + src.SelectionLength)
                 ' The pasted text replaces the selection. With no selection it is inserted at the
-                ' caret.
+                ' caret, which then stands after it.
                 src.Text = p1 + txt + p2
+                src.SelectionStart = firstMatch + txt.Length
             End If
         End If
     End Sub

@@ -25,6 +25,6 @@ Public Class EventUtil
     ''' </summary>
     Declare Function CeRunAppAtEvent Lib "Coredll" ( _
         ByVal pwszAppName As String, _
-        ByVal lWhichEvent As Long) _
+        ByVal lWhichEvent As Integer) _
     As Boolean
 End Class

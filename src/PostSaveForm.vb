@@ -136,6 +136,7 @@ Public Class PostSaveForm
             ' The list is reloaded after the modal dialog closes, so any change PostForm made to
             ' stored articles shows up.
             frmPost.ShowDialog()
+            frmPost.Dispose()
             fillArticles()
         End If
     End Sub

@@ -98,10 +98,10 @@ Public Class Raw
             Dim ip As System.Net.IPAddress
 
             ' Any lookup failure is reported as SOCKET_ERROR. Only the first address in the list
-            ' is tried.
+            ' is tried; a numeric address is used as it is, with no lookup.
             Try
                 If Util.isIPAddress(hostname) Then
-                    ip = System.Net.Dns.GetHostByAddress(hostname).AddressList(0)
+                    ip = System.Net.IPAddress.Parse(hostname)
                 Else
                     ip = System.Net.Dns.GetHostByName(hostname).AddressList(0)
                 End If
@@ -283,7 +283,7 @@ Public Class Raw
 
 
     Public Function xhdr(ByVal headerLine As String, ByVal articleRange As String) As RawResponse
-        Dim cmd As String = "XHDR" & headerLine
+        Dim cmd As String = "XHDR " & headerLine
         If articleRange <> Nothing Then
             cmd = cmd & " " & articleRange
         End If
@@ -311,7 +311,7 @@ Public Class Raw
     End Function
 
     Public Function xpat(ByVal headerLine As String, ByVal articleRange As String, ByVal pattern As String) As RawResponse
-        Dim cmd As String = "XPAT" & headerLine & " " & articleRange & " " & pattern
+        Dim cmd As String = "XPAT " & headerLine & " " & articleRange & " " & pattern
         Dim response As RawResponse = sendCommand(cmd)
         Return response
     End Function

@@ -137,7 +137,7 @@ Partial Public Class ServerForm
 				MessageBox.Show(Constant.Add_Server_Error)
 			Else
 				' The new id is read back by name after the insert.
-				si.serverId = DBOper.getServerIdByName(txtServerName.Text)
+				si.serverId = DBOper.getServerIdByName(txtServerName.Text.Trim)
 				' The session must exist here because the steps below set its host and port.
 				si.session = New Session(txtServerAddress.Text)
 			End If

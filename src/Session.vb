@@ -204,8 +204,9 @@ Public Class Session
             retObj = nntpAccess.readMore()
             retErrNum = retObj.getErrorValue
             retSvrResponse = retObj.getServerResponse()
-            ' Checked before appending so the terminator never reaches the body.
-            If (retSvrResponse.Equals(".")) Then
+            ' Checked before appending so neither the terminator nor a failure's text reaches the
+            ' body.
+            If (retErrNum <> Errs.OK OrElse retSvrResponse.Equals(".")) Then
                 Exit While
             End If
             articleBody.Append(retSvrResponse + Constant.NewLine)
@@ -625,11 +626,15 @@ Public Class Session
         ' cleared first.
         retObj = nntpAccess.readMore()
         Dim retSvrResponse As String
-        While (Not retObj.getServerResponse().Equals(".")) ' The end.
+        While (retObj.getErrorValue() = Errs.OK AndAlso Not retObj.getServerResponse().Equals(".")) ' The end.
             retSvrResponse = retObj.getServerResponse()
             retSvrArticleIds.Add(retSvrResponse)
             retObj = nntpAccess.readMore()
         End While
+        If (retObj.getErrorValue() <> Errs.OK) Then
+            retErrNum = retObj.getErrorValue()
+            lastServerErrorMessage = retObj.getServerResponse()
+        End If
         Return (retErrNum)
     End Function
 

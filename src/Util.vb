@@ -62,11 +62,11 @@ Public Class Util
 
     Public Shared Function isIPAddress(ByVal str As String) As Boolean
         If str IsNot Nothing And Not "".Equals(str) Then
-            Dim strs() As String = New Regex("(.)").Split(str)
+            Dim strs() As String = New Regex("\.").Split(str)
             If strs.Length = 4 Or strs.Length = 6 Then
                 Dim i As Integer
                 For i = 0 To strs.Length - 1
-                    If Not (strs(i) = CStr(CInt(strs(i)))) Then
+                    If Not (strs(i) = CStr(Val(strs(i)))) Then
                         Return False
                     End If
                 Next
@@ -91,16 +91,16 @@ Public Class Util
 
         End Try
         Try
-            ' 'PST' is matched as literal text. The two-digit day form is tried before the
-            ' one-digit form below.
+            ' 'PST' is matched as literal text, eight hours behind UTC. The two-digit day form is
+            ' tried before the one-digit form below.
             dt = DateTime.ParseExact(str, "ddd, dd MMM yyyy HH\:mm\:ss 'PST'", System.Globalization.DateTimeFormatInfo.InvariantInfo)
-            Return dt.ToLocalTime()
+            Return dt.AddHours(8).ToLocalTime()
         Catch ex As Exception
 
         End Try
         Try
             dt = DateTime.ParseExact(str, "ddd, d MMM yyyy HH\:mm\:ss 'PST'", System.Globalization.DateTimeFormatInfo.InvariantInfo)
-            Return dt.ToLocalTime()
+            Return dt.AddHours(8).ToLocalTime()
         Catch ex As Exception
 
         End Try

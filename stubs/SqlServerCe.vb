@@ -39,8 +39,8 @@ Namespace System.Data.SqlServerCe
 
     ''' <summary>
     ''' A light wrapper: the process keeps ONE SQLite connection per database file, shared by every
-    ''' wrapper and thread. Dispose only marks the wrapper closed, because DBOper disposes its
-    ''' connection while other threads may still run commands on it.
+    ''' wrapper and thread. Dispose marks the wrapper closed, and a command on a closed wrapper
+    ''' fails, as on the device.
     ''' </summary>
     Public Class SqlCeConnection
         Implements IDisposable
@@ -202,11 +202,12 @@ Namespace System.Data.SqlServerCe
                     Throw New SqlCeException(ex.Message, ex)
                 End Try
             End SyncLock
-            Return New SqlCeDataReader(rows)
+            Return New SqlCeDataReader(rows, Connection)
         End Function
 
         Private Function SharedConnection() As SqliteConnection
             If Connection Is Nothing Then Throw New InvalidOperationException("Connection is not set.")
+            If Connection.State <> ConnectionState.Open Then Throw New InvalidOperationException("The connection is closed.")
             Return Connection.Underlying()
         End Function
 
@@ -243,18 +244,24 @@ Namespace System.Data.SqlServerCe
         End Function
     End Class
 
-    ''' <summary>A reader over rows already read into memory; it holds no connection.</summary>
+    ''' <summary>
+    ''' A reader over rows already read into memory. Like a reader on the device, it cannot read on
+    ''' once its connection is closed.
+    ''' </summary>
     Public Class SqlCeDataReader
         Implements IDisposable
 
         Private rows As List(Of Object())
         Private index As Integer = -1
+        Private conn As SqlCeConnection
 
-        Friend Sub New(ByVal rows As List(Of Object()))
+        Friend Sub New(ByVal rows As List(Of Object()), ByVal conn As SqlCeConnection)
             Me.rows = rows
+            Me.conn = conn
         End Sub
 
         Public Function Read() As Boolean
+            If conn.State <> ConnectionState.Open Then Throw New InvalidOperationException("The connection is closed.")
             index += 1
             Return index < rows.Count
         End Function

@@ -144,10 +144,46 @@ Public Class DBOperTests
     End Sub
 
     <Fact>
+    Public Sub ArticlesSavedOnTheirOwnThreadsWhileTheDownloadReadsAreAllStored()
+        freshStore()
+        Dim svr As Integer = newServer("threads")
+        Dim grp As Integer = newGroup(svr, "misc.test")
+        ' as in a download, threads read the group's articles while others store articles; the
+        ' connection is renewed every 50 calls all the while
+        Dim failures As New ArrayList
+        Dim threads As New ArrayList
+        For n As Integer = 0 To 7
+            Dim t As New Thread(Sub(state)
+                                    Try
+                                        For k As Integer = 1 To 100
+                                            If CInt(state) Mod 2 = 0 Then
+                                                DBOper.getMessageid_Articleid_Hash(grp)
+                                            Else
+                                                Assert.True(DBOper.addArticle("<" & CInt(state) & "." & k & "@x.test>", "body", "a", grp, DateTime.Now, 0, svr, "s"))
+                                            End If
+                                        Next
+                                    Catch ex As Exception
+                                        SyncLock failures
+                                            failures.Add(ex)
+                                        End SyncLock
+                                    End Try
+                                End Sub)
+            t.Start(n)
+            threads.Add(t)
+        Next
+        For Each t As Thread In threads
+            t.Join()
+        Next
+        Assert.Empty(failures)
+        Assert.Equal(400, DBOper.getArticles(Nothing).Count)
+    End Sub
+
+    <Fact>
     Public Sub SavedArticleIsUpdatedAndReadBack()
         Dim saved As CultureInfo = Thread.CurrentThread.CurrentCulture
         Try
-            ' a day-first culture: the postdate written as culture text must read back unchanged
+            ' a day-first culture: the postdate must reach the engine in its own form and read back
+            ' unchanged
             Thread.CurrentThread.CurrentCulture = New CultureInfo("en-GB")
             freshStore()
             Dim svr As Integer = newServer("outbox")
@@ -167,6 +203,10 @@ Public Class DBOperTests
 
             Dim later As New DateTime(2025, 11, 25, 21, 30, 45)
             Assert.True(DBOper.updateSaveArticle(item.saveArticleId, "posted body", later, "posted", define.SavePostArticle_Status_Send, "misc.o'test"))
+            Dim stored As New System.Data.SqlServerCe.SqlCeCommand("select postdate from savearticle where savearticleid = " & item.saveArticleId, DBOper.getConnection())
+            Dim text As System.Data.SqlServerCe.SqlCeDataReader = stored.ExecuteReader(Data.CommandBehavior.SingleResult)
+            Assert.True(text.Read())
+            Assert.Equal("2025-11-25 21:30:45", text.GetString(0))
             Dim updated As SaveArticleItem = CType(DBOper.getSaveArticle(" where savearticleid = ?", item.saveArticleId)(0), SaveArticleItem)
             Assert.Equal(later, updated.postDate)
             Assert.Equal("posted", updated.subject)

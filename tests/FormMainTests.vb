@@ -75,6 +75,18 @@ Public Class FormMainTests
         f.mnuDelSvr.PerformClick()
         Assert.Equal(0, f.tvServer.Nodes.Count)
         Assert.Equal(0, DBOper.getServers(Nothing).Count)
+
+        ' a name typed with a space after it is stored trimmed, and its node is added
+        whenShown(Of ServerForm)(Sub(s)
+                                     s.txtServerName.Text = "spaced "
+                                     s.txtServerAddress.Text = Host
+                                     s.txtEmail.Text = "me@talmezo.test"
+                                     s.txtNickname.Text = "Me"
+                                     s.Close()
+                                 End Sub)
+        f.mnuAddSvr.PerformClick()
+        Assert.Equal(1, f.tvServer.Nodes.Count)
+        Assert.Equal(DBOper.getServerIdByName("spaced"), CType(f.tvServer.Nodes(0).Tag, ServerItem).serverId)
         f.Close()
     End Sub
 
@@ -201,6 +213,11 @@ Public Class FormMainTests
         Dim f As FormMain = startMain()
         Dim svrNode As TreeNode = addInn(f)
         DBOper.updateGroupMaxSvrArticleId(highMark(), groupId("misc.test"))
+        ' misc.demo is subscribed too and downloaded after misc.test, with nothing new
+        Dim sid As Integer = CType(svrNode.Tag, ServerItem).serverId
+        DBOper.addGroup("misc.demo", True, sid)
+        DBOper.updateGroupSubed(sid, "misc.demo", True)
+        DBOper.updateGroupMaxSvrArticleId(highMark("misc.demo"), groupId("misc.demo"))
         Dim tag As String = Guid.NewGuid().ToString("N")
         Dim parent As String = postRaw("misc.test", "thread " & tag, "parent body")
         f.tvServer.SelectedNode = svrNode
@@ -215,6 +232,7 @@ Public Class FormMainTests
         Assert.Equal("Re: thread " & tag, f.tvThread.Nodes(0).Nodes(0).Text)
         Assert.Equal("parent body", storedArticle("thread " & tag).loadBodyFromDB())
         Assert.Equal(highMark(), CType(DBOper.getGroups(" where groupname = 'misc.test'")(0), GroupItem).maxSvrArticleId)
+        Assert.Equal(highMark("misc.demo"), CType(DBOper.getGroups(" where groupname = 'misc.demo'")(0), GroupItem).maxSvrArticleId)
         f.Close()
     End Sub
 
@@ -540,10 +558,27 @@ Public Class FormMainTests
                                      s.txtNickname.SelectAll()
                                      FormMain.cmEdit.MenuItems(2).PerformClick()
                                      Assert.Equal("cut me", s.txtNickname.Text)
+                                     ' a second paste goes in after the first
+                                     s.txtNickname.Text = "[]"
+                                     s.txtNickname.SelectionStart = 1
+                                     FormMain.cmEdit.MenuItems(2).PerformClick()
+                                     FormMain.cmEdit.MenuItems(2).PerformClick()
+                                     Assert.Equal("[cut mecut me]", s.txtNickname.Text)
                                      s.Close()
                                  End Sub)
         f.mnuAddSvr.PerformClick()
         f.Close()
+
+        ' text that the clipboard does not take leaves it closed for others
+        Assert.False(Global.TalmeZo.Clipboard.SetClipboardText(""))
+        Dim taken As Boolean = False
+        Dim otherThread As New Threading.Thread(Sub() taken = Global.TalmeZo.Clipboard.SetClipboardText("next"))
+        otherThread.Start()
+        otherThread.Join()
+        Assert.True(taken)
+        ' the library's clipboard allocates through the same LocalAlloc
+        Assert.True(com.renritor.util.ce.Clipboard.SetClipboardText("shared"))
+        Assert.Equal("shared", Global.TalmeZo.Clipboard.GetClipboardText())
     End Sub
 
     <Fact>

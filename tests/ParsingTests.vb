@@ -17,9 +17,10 @@ Public Class ParsingTests
         Assert.Equal(localOf(15, 8), Util.getNewsDateTime("Tue, 15 Dec 2026 10:20:30 +0800"))
         Assert.Equal(localOf(1, 8), Util.getNewsDateTime("Tue, 1 Dec 2026 10:20:30 +0800"))
         Assert.Equal(localOf(1, -5), Util.getNewsDateTime("Tue, 1 Dec 2026 10:20:30 -0500"))
-        ' "PST" is matched as literal text and the clock time is taken as UTC
-        Assert.Equal(localOf(15, 0), Util.getNewsDateTime("Tue, 15 Dec 2026 10:20:30 PST"))
-        Assert.Equal(localOf(1, 0), Util.getNewsDateTime("Tue, 1 Dec 2026 10:20:30 PST"))
+        ' "PST", eight hours behind UTC
+        Assert.Equal(localOf(15, -8), Util.getNewsDateTime("Tue, 15 Dec 2026 10:20:30 PST"))
+        Assert.Equal(localOf(1, -8), Util.getNewsDateTime("Tue, 1 Dec 2026 10:20:30 PST"))
+        Assert.Equal(localOf(15, -8), com.renritor.util.Util.getPossibleDateTime("Tue, 15 Dec 2026 10:20:30 PST"))
         ' without weekday
         Assert.Equal(localOf(15, 8), Util.getNewsDateTime("15 Dec 2026 10:20:30 +08:00"))
         Assert.Equal(localOf(1, -5), Util.getNewsDateTime("1 Dec 2026 10:20:30 -05:00"))
@@ -39,6 +40,7 @@ Public Class ParsingTests
             "References: <a@x.test>",
             " <b@x.test>",
             "  <c@x.test>",
+            vbTab & "<d@x.test>",
             "Newsgroups: misc.test,misc.demo",
             "X-Empty:",
             "Message-ID: <m@x.test>",
@@ -48,7 +50,7 @@ Public Class ParsingTests
         Assert.Null(header.getFieldValue("X-Old"))
         Assert.Equal("Re: x: y", header.getFieldValue(ArticleHeader.SUBJECT))
         Assert.Equal("Tester <tester@talmezo.test>", header.getFieldValue(ArticleHeader.FROM))
-        Assert.Equal("<a@x.test> <b@x.test>  <c@x.test>", header.getFieldValue(ArticleHeader.REFERENCES))
+        Assert.Equal("<a@x.test> <b@x.test>  <c@x.test>" & vbTab & "<d@x.test>", header.getFieldValue(ArticleHeader.REFERENCES))
         Assert.Equal("<m@x.test>", header.getFieldValue(ArticleHeader.MESSAGE_ID))
         Assert.Equal(New String() {"misc.test", "misc.demo"}, header.getGroups())
         Assert.Null(header.getFieldValue("X-Empty"))
@@ -59,6 +61,18 @@ Public Class ParsingTests
         header.setFromHeadResponse(New ArrayList(New String() {"Subject: other", "Lines: 3"}), False)
         Assert.Equal("Re: x: y", header.getFieldValue(ArticleHeader.SUBJECT))
         Assert.Equal("3", header.getFieldValue(ArticleHeader.LINES))
+    End Sub
+
+    <Fact>
+    Public Sub IPAddressIsFourNumbersBetweenDots()
+        For Each isIP As Func(Of String, Boolean) In New Func(Of String, Boolean)() {AddressOf Util.isIPAddress, AddressOf com.renritor.util.Util.isIPAddress}
+            Assert.True(isIP("127.0.0.1"))
+            Assert.True(isIP("10.20.30.40"))
+            Assert.False(isIP("1.2.3"))
+            Assert.False(isIP("news.isp.co.uk"))
+            Assert.False(isIP("localhost"))
+            Assert.False(isIP(""))
+        Next
     End Sub
 
     <Fact>

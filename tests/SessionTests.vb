@@ -1,3 +1,8 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+
 ''' <summary>
 ''' Session against the INN server: misc.test keeps growing across runs, so every check uses a
 ''' unique subject and numbers read first.
@@ -108,7 +113,53 @@ Public Class SessionTests
 
         Assert.Equal("first line" & Constant.NewLine & "second line" & Constant.NewLine, s.getArticleBody(messageId))
         Assert.Null(s.getArticleBody("<missing-" & Guid.NewGuid().ToString("N") & "@talmezo.test>"))
+
+        ' XHDR and XPAT name the header after a space
+        Assert.Equal(Errs.OK, s.getArticleHeaderField(byNumber, ArticleHeader.SUBJECT))
+        Dim r As New Raw
+        Assert.Equal(Errs.OK, r.connect(Host, OpenPort, Text.Encoding.ASCII).getErrorValue())
+        r.group(TestGroup)
+        Assert.StartsWith("221", r.xpat(ArticleHeader.SUBJECT, number & "-" & number, "*").getServerResponse())
+        r.quit()
         s.close()
+    End Sub
+
+    <Fact>
+    Public Sub NewNewsEndsWithTheErrorWhenTheConnectionDropsMidList()
+        ' a server that sends one Message-ID of the list, then resets the connection
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        Dim server As New Thread(Sub()
+                                     Dim client As Socket = listener.AcceptSocket()
+                                     Dim stream As New NetworkStream(client)
+                                     Dim writer As New StreamWriter(stream)
+                                     writer.AutoFlush = True
+                                     writer.Write("200 ready" & vbCrLf)
+                                     Dim reader As New StreamReader(stream)
+                                     reader.ReadLine()
+                                     writer.Write("230 list follows" & vbCrLf & "<a@x.test>" & vbCrLf)
+                                     Thread.Sleep(500)
+                                     client.LingerState = New LingerOption(True, 0)
+                                     client.Close()
+                                     listener.Stop()
+                                 End Sub)
+        server.Start()
+        Dim s As New Session(Host, CType(listener.LocalEndpoint, IPEndPoint).Port)
+        Assert.Equal(Errs.OK, s.forceStart())
+        Dim ids As New ArrayList
+        Dim result As Object = Nothing
+        Dim reading As New Thread(Sub()
+                                      Try
+                                          result = s.newNews(TestGroup, DateTime.UtcNow, Nothing, ids)
+                                      Catch ex As Exception
+                                          result = ex
+                                      End Try
+                                  End Sub)
+        reading.IsBackground = True
+        reading.Start()
+        Assert.True(reading.Join(10000))
+        Assert.Equal(Errs.SOCKET_ERROR, result)
+        Assert.Equal(New Object() {"<a@x.test>"}, ids.ToArray())
     End Sub
 
     <Fact>

@@ -121,13 +121,13 @@ Public Module Support
     End Function
 
     ''' <summary>
-    ''' The highest article number the server has in misc.test now.
+    ''' The highest article number the server has in the group now.
     ''' </summary>
-    Public Function highMark() As Integer
+    Public Function highMark(Optional ByVal group As String = "misc.test") As Integer
         Dim s As New Session(Host, OpenPort)
         s.forceStart()
         Dim ids As New ArrayList
-        s.getAllArticleIDs("misc.test", ids, 0)
+        s.getAllArticleIDs(group, ids, 0)
         s.close()
         If ids.Count = 0 Then Return 0
         Return CInt(ids(ids.Count - 1))

@@ -21,6 +21,7 @@ Public Class SortableColHeader
     'constructor takes sort order and value type.
     Public Sub New(ByVal asc As Boolean, ByVal isNumCompare As Boolean)
         ascending = asc
+        Me.isNumCompare = isNumCompare
     End Sub
 
     Public Sub New(ByVal asc As Boolean)

@@ -27,11 +27,11 @@ Public Class Util
 
     Public Shared Function isIPAddress(ByVal str As String) As Boolean
         If Not (str Is Nothing) And Not ("".Equals(str)) Then
-            Dim ss() As String = New Regex("(.)").Split(str)
+            Dim ss() As String = New Regex("\.").Split(str)
             If ss.Length = 4 Or ss.Length = 6 Then
                 Dim i As Integer
                 For i = 0 To ss.Length - 1
-                    If ss(i) <> CType(CType(ss(i), Integer), String) Then Return False
+                    If ss(i) <> CType(Val(ss(i)), String) Then Return False
                 Next
                 Return True
             End If
@@ -55,15 +55,16 @@ Public Class Util
         Catch e As Exception
         End Try
 
+        ' PST is eight hours behind UTC.
         Try
             t = DateTime.ParseExact(str, "ddd, dd MMM yyyy HH\:mm\:ss 'PST'", DateTimeFormatInfo.InvariantInfo)
-            t = t.ToLocalTime()
+            t = t.AddHours(8).ToLocalTime()
             Return t
         Catch e As Exception
         End Try
         Try
             t = DateTime.ParseExact(str, "ddd, d MMM yyyy HH\:mm\:ss 'PST'", DateTimeFormatInfo.InvariantInfo)
-            t = t.ToLocalTime()
+            t = t.AddHours(8).ToLocalTime()
             Return t
         Catch e As Exception
         End Try
@@ -118,9 +119,9 @@ Public Class Util
     Public Shared Sub handleOnlyDigital(ByVal e As System.Windows.Forms.KeyPressEventArgs)
 
         If (Not Char.IsDigit(e.KeyChar)) And Not (e.KeyChar = vbBack) Then
-            e.Handled = False
-        Else
             e.Handled = True
+        Else
+            e.Handled = False
         End If
     End Sub
 

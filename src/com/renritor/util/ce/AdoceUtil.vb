@@ -16,17 +16,17 @@ Public Class AdoceUtil
 	''' <param name="dwFlags">must be zero</param>
 	''' <returns>One of the CEDB_ERRORS values</returns>
 	<DllImport("coredll.dll")> _
-	Public Shared Function CeMountDBVol(ByVal pGUID As Guid, ByVal lpszVol As String, ByVal dwFlags As Integer) As Integer
+	Public Shared Function CeMountDBVol(ByRef pGUID As Guid, ByVal lpszVol As String, ByVal dwFlags As Integer) As Integer
 	End Function
 	''' <summary>
 	''' Takes the same volume GUID as CeMountDBVol and CeUnmountDBVol. The Integer result goes
 	''' straight back to the caller.
 	''' </summary>
 	<DllImport("coredll.dll")> _
-	Public Shared Function CeFlushDBVol(ByVal pGUID As Guid) As Integer
+	Public Shared Function CeFlushDBVol(ByRef pGUID As Guid) As Integer
 	End Function
 	<DllImport("coredll.dll")> _
-	Public Shared Function CeUnmountDBVol(ByVal pGUID As Guid) As Integer
+	Public Shared Function CeUnmountDBVol(ByRef pGUID As Guid) As Integer
 	End Function
 
 	''' <summary>
@@ -41,7 +41,7 @@ Public Class AdoceUtil
 	''' Extended error information is available from CeGetLastError.
 	''' See the Remarks section for a list of information about error codes with values less than 1000</returns>
 	<DllImport("coredll.dll")> _
-	Public Shared Function CeCreateDatabaseEx2(ByVal pguid As System.Guid, ByRef pInfo As CEDBASEINFOEX) As Integer
+	Public Shared Function CeCreateDatabaseEx2(ByRef pguid As System.Guid, ByVal pInfo As CEDBASEINFOEX) As Integer
 	End Function
 
 

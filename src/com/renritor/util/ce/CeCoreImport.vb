@@ -164,7 +164,7 @@ Public Class CeCoreImport
 	''' Callers pass &amp;H40, the ZeroInit value in MemoryAllocFlags, and treat IntPtr.Zero as
 	''' failure.
 	''' </summary>
-	<DllImport("CoreDll")> _
+	<DllImport("CoreDll", EntryPoint:="LocalAlloc")> _
 	Public Shared Function LocalAllocCE(ByVal uFlags As Integer, ByVal uBytes As Integer) As IntPtr
 	End Function
 

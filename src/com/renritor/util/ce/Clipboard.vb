@@ -48,7 +48,13 @@ Namespace com.renritor.util.ce
 						If Not ret2.Equals(IntPtr.Zero) Then
 							result = True
 						End If
+					Else
+						' The clipboard did not take the text, so its memory is still ours to free.
+						Marshal.FreeHGlobal(clipMem)
+						CeCoreImport.CloseClipboard()
 					End If
+				Else
+					CeCoreImport.CloseClipboard()
 				End If
 			End If
 

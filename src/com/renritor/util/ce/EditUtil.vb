@@ -84,8 +84,9 @@ Namespace com.renritor.util.ce
 					textAfterSelectionEnd = src.Text.Substring(src.SelectionStart + src.SelectionLength)
 
 					' The pasted text replaces the current selection, or goes in at the caret when
-					' nothing is selected.
+					' nothing is selected. The caret then stands after it.
 					src.Text = textUntilSelectionStart + transferText + textAfterSelectionEnd
+					src.SelectionStart = textUntilSelectionStart.Length + transferText.Length
 
 				End If
 			End If

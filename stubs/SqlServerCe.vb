@@ -66,6 +66,11 @@ Namespace System.Data.SqlServerCe
             connState = ConnectionState.Closed
         End Sub
 
+        ''' <summary>As on the device, a command or reader cannot use a closed connection.</summary>
+        Friend Sub CheckOpen()
+            If connState <> ConnectionState.Open Then Throw New InvalidOperationException("The connection is closed.")
+        End Sub
+
         ''' <summary>
         ''' "Data Source = \My Documents\x.sdf" gives "/My Documents/x.sdf", the file Mono opens for
         ''' the device path under MONO_IOMAP=all.
@@ -207,7 +212,7 @@ Namespace System.Data.SqlServerCe
 
         Private Function SharedConnection() As SqliteConnection
             If Connection Is Nothing Then Throw New InvalidOperationException("Connection is not set.")
-            If Connection.State <> ConnectionState.Open Then Throw New InvalidOperationException("The connection is closed.")
+            Connection.CheckOpen()
             Return Connection.Underlying()
         End Function
 
@@ -261,7 +266,7 @@ Namespace System.Data.SqlServerCe
         End Sub
 
         Public Function Read() As Boolean
-            If conn.State <> ConnectionState.Open Then Throw New InvalidOperationException("The connection is closed.")
+            conn.CheckOpen()
             index += 1
             Return index < rows.Count
         End Function

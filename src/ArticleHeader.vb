@@ -12,7 +12,7 @@ Public Class ArticleHeader
     Private fieldMap As New System.Collections.Hashtable
     Private uneditedHeader As System.Collections.ArrayList
 
-    Public Shared ReadOnly dates As String = "Date"
+    Public Shared ReadOnly [DATE] As String = "Date"
     Public Shared ReadOnly FROM As String = "From"
     Public Shared ReadOnly SUBJECT As String = "Subject"
     Public Shared ReadOnly MESSAGE_ID As String = "Message-ID"

@@ -200,7 +200,7 @@ Public Class DLStatusForm
                     serverItem.session.getArticleHeader(a)
                     Dim ah As ArticleHeader = a.getHeader
                     Dim refField As String = ah.getFieldValue(ArticleHeader.REFERENCES)
-                    Dim d As Date = Util.getNewsDateTime(ah.getFieldValue(ArticleHeader.dates))
+                    Dim d As Date = Util.getNewsDateTime(ah.getFieldValue(ArticleHeader.DATE))
                     Dim from As String = ah.getFieldValue(ArticleHeader.FROM)
                     Dim newsSubject As String = ah.getFieldValue(ArticleHeader.SUBJECT)
                     Dim mID As String = ah.getFieldValue(ArticleHeader.MESSAGE_ID)

@@ -149,7 +149,7 @@ Public Class DownloadThread
                     Dim newsDate As DateTime
                     strBody = Nothing
                     sRef = header.getFieldValue(ArticleHeader.REFERENCES)
-                    newsDate = Util.getNewsDateTime(header.getFieldValue(ArticleHeader.dates))
+                    newsDate = Util.getNewsDateTime(header.getFieldValue(ArticleHeader.DATE))
                     author = header.getFieldValue(ArticleHeader.FROM)
                     subject = header.getFieldValue(ArticleHeader.SUBJECT)
                     msg = header.getFieldValue(ArticleHeader.MESSAGE_ID)

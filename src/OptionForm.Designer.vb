@@ -52,7 +52,7 @@ Partial Class OptionForm
   Friend WithEvents chkWarnAbandonNewArticle As System.Windows.Forms.CheckBox
   Friend WithEvents cbDeleteExpireArticle As System.Windows.Forms.CheckBox
   Friend WithEvents pnlColorOrg As System.Windows.Forms.Panel
-  Friend WithEvents undArticleExpire As System.Windows.Forms.NumericUpDown
+  Friend WithEvents nudArticleExpire As System.Windows.Forms.NumericUpDown
   Friend WithEvents pnlColorNewsgroups As System.Windows.Forms.Panel
   Friend WithEvents pnlColorReference As System.Windows.Forms.Panel
   Friend WithEvents pnlColorMessageid As System.Windows.Forms.Panel
@@ -118,7 +118,7 @@ Partial Class OptionForm
     Me.pnlColorMessageid = New System.Windows.Forms.Panel
     Me.tpSend = New System.Windows.Forms.TabPage
     Me.cbReplyLimitQuoteLines = New System.Windows.Forms.CheckBox
-    Me.undArticleExpire = New System.Windows.Forms.NumericUpDown
+    Me.nudArticleExpire = New System.Windows.Forms.NumericUpDown
     Me.cbDeleteExpireArticle = New System.Windows.Forms.CheckBox
     Me.Label4 = New System.Windows.Forms.Label
     Me.Label12 = New System.Windows.Forms.Label
@@ -347,7 +347,7 @@ Partial Class OptionForm
     Me.pnlColorMessageid.Location = New System.Drawing.Point(168, 84)
     Me.pnlColorMessageid.Size = New System.Drawing.Size(54, 18)
     Me.tpSend.Controls.Add(Me.cbReplyLimitQuoteLines)
-    Me.tpSend.Controls.Add(Me.undArticleExpire)
+    Me.tpSend.Controls.Add(Me.nudArticleExpire)
     Me.tpSend.Controls.Add(Me.cbDeleteExpireArticle)
     Me.tpSend.Controls.Add(Me.Label4)
     Me.tpSend.Controls.Add(Me.Label12)
@@ -363,11 +363,11 @@ Partial Class OptionForm
     Me.cbReplyLimitQuoteLines.Location = New System.Drawing.Point(16, 104)
     Me.cbReplyLimitQuoteLines.Size = New System.Drawing.Size(96, 24)
     Me.cbReplyLimitQuoteLines.Text = "Quote lines limit"
-    Me.undArticleExpire.Location = New System.Drawing.Point(16, 176)
-    Me.undArticleExpire.Maximum = New Decimal(New Integer() {1000000, 0, 0, 0})
-    Me.undArticleExpire.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
-    Me.undArticleExpire.Size = New System.Drawing.Size(80, 21)
-    Me.undArticleExpire.Value = New Decimal(New Integer() {1, 0, 0, 0})
+    Me.nudArticleExpire.Location = New System.Drawing.Point(16, 176)
+    Me.nudArticleExpire.Maximum = New Decimal(New Integer() {1000000, 0, 0, 0})
+    Me.nudArticleExpire.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
+    Me.nudArticleExpire.Size = New System.Drawing.Size(80, 21)
+    Me.nudArticleExpire.Value = New Decimal(New Integer() {1, 0, 0, 0})
     Me.cbDeleteExpireArticle.Location = New System.Drawing.Point(8, 144)
     Me.cbDeleteExpireArticle.Size = New System.Drawing.Size(208, 24)
     Me.cbDeleteExpireArticle.Text = "Delete expire article after"

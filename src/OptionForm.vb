@@ -60,7 +60,7 @@ Public Class OptionForm
     cbReplyLimitQuoteLines.Checked = Config.instant.isLimitQuoteLinesCount
     nudReplyLimitQuoteLines.Text = CStr(Config.instant.limitQuoteLinesCount)
     cbDeleteExpireArticle.Checked = Config.instant.isDeleteExpireArticle
-    undArticleExpire.Text = CStr(Config.instant.deleteArticeExpireDay)
+    nudArticleExpire.Text = CStr(Config.instant.deleteArticeExpireDay)
     cbDLLimitArticleCount.Checked = Config.instant.isLimitDownloadArticleCount
     nudDLArticleCount.Text = CStr(Config.instant.downloadArticleLimitCount)
     chkGetArticleBody.Checked = Config.instant.isDownloadArticleBody
@@ -161,9 +161,9 @@ Public Class OptionForm
       nudReplyLimitQuoteLines.Enabled = False
     End If
     If cbDeleteExpireArticle.Checked Then
-      undArticleExpire.Enabled = True
+      nudArticleExpire.Enabled = True
     Else
-      undArticleExpire.Enabled = False
+      nudArticleExpire.Enabled = False
     End If
 #End Region
 #Region "Download"
@@ -216,7 +216,7 @@ Public Class OptionForm
     End Try
     Config.instant.isDeleteExpireArticle = cbDeleteExpireArticle.Checked
     Try
-      Config.instant.deleteArticeExpireDay = CInt(undArticleExpire.Text)
+      Config.instant.deleteArticeExpireDay = CInt(nudArticleExpire.Text)
     Catch ex As Exception
 
     End Try

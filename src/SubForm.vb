@@ -27,22 +27,22 @@ Partial Public Class SubForm
 
     Private Sub initGUI()
         Me.Text = Constant.Sub_Newsgroup
-        Dim colUnsub As New SortableColHeader(True)
-        colUnsub.Text = "Group Name"
-        colUnsub.Width = Me.Width - 5
-        colUnsub.TextAlign = HorizontalAlignment.Center
-
         Dim colSub As New SortableColHeader(True)
         colSub.Text = "Group Name"
         colSub.Width = Me.Width - 5
         colSub.TextAlign = HorizontalAlignment.Center
+
+        Dim colUnsub As New SortableColHeader(True)
+        colUnsub.Text = "Group Name"
+        colUnsub.Width = Me.Width - 5
+        colUnsub.TextAlign = HorizontalAlignment.Center
 
         lstSub.View = View.Details
         lstSub.FullRowSelect = True
         lstSub.HeaderStyle = ColumnHeaderStyle.Clickable
 
         lstSub.Columns.Clear()
-        lstSub.Columns.Add(colUnsub)
+        lstSub.Columns.Add(colSub)
 
 
         lstUnsub.View = View.Details
@@ -50,7 +50,7 @@ Partial Public Class SubForm
         lstUnsub.HeaderStyle = ColumnHeaderStyle.Clickable
 
         lstUnsub.Columns.Clear()
-        lstUnsub.Columns.Add(colSub)
+        lstUnsub.Columns.Add(colUnsub)
 
 
         ' With no groups, the available list stays empty.

@@ -966,20 +966,20 @@ Public Class DBOper
         Try
             cm = New SqlCeCommand(sql, getConnection)
             cm.CommandType = CommandType.Text
-            Dim parasubject As New SqlCeParameter("groupname", SqlDbType.NVarChar)
+            Dim paragroupname As New SqlCeParameter("groupname", SqlDbType.NVarChar)
             Dim parapostdate As New SqlCeParameter("postdate", SqlDbType.DateTime)
             Dim paraserverid As New SqlCeParameter("serverid", SqlDbType.Int)
             Dim parastatus As New SqlCeParameter("status", SqlDbType.NChar)
-            Dim parag As New SqlCeParameter("subject", SqlDbType.NVarChar)
+            Dim parasubject As New SqlCeParameter("subject", SqlDbType.NVarChar)
             Dim parareference As New SqlCeParameter("reference", SqlDbType.NVarChar)
             Dim parabody As New SqlCeParameter("body", SqlDbType.NText)
             ' Bound by position: the Add order must match the column order in the insert
             ' (groupname, postdate, serverid, status, subject, reference, body).
-            cm.Parameters.Add(parasubject)
+            cm.Parameters.Add(paragroupname)
             cm.Parameters.Add(parapostdate)
             cm.Parameters.Add(paraserverid)
             cm.Parameters.Add(parastatus)
-            cm.Parameters.Add(parag)
+            cm.Parameters.Add(parasubject)
             cm.Parameters.Add(parareference)
             cm.Parameters.Add(parabody)
             cm.Parameters(0).Value = groupName

@@ -481,7 +481,7 @@ Public Class DBOper
     End Function
 
     <MethodImpl(MethodImplOptions.Synchronized)> _
-    Shared Function updateServerGroupGeted1(ByVal groupGeted As Char, ByVal serverId As Integer) As Boolean
+    Shared Function updateServerGroupGeted(ByVal groupGeted As Char, ByVal serverId As Integer) As Boolean
         Dim sql As String = "update server set groupgeted = '" & groupGeted & "' where serverid = " & serverId
         Dim result As Boolean = True
         Try

@@ -477,12 +477,12 @@ Public Class Session
 
 
     ''' <summary>
-    ''' Set only by forceStart and never reset in this class, so tryToStart1 makes at most one
+    ''' Set only by forceStart and never reset in this class, so tryToStart makes at most one
     ''' attempt per Session.
     ''' </summary>
     Dim tryToConnect As Boolean = False
 
-    Public Function tryToStart1() As Boolean
+    Public Function tryToStart() As Boolean
         ' Skips the attempt when already connected or when an earlier attempt was made, even a
         ' failed one.
         If (Not (isConnected() Or isTryToConnect())) Then

@@ -46,7 +46,7 @@ Public Class Util
     ''' <summary>
     ''' Directory part of the executing assembly's code base.
     ''' </summary>
-    Public Shared Function getFullAppPath1() As String
+    Public Shared Function getFullAppPath() As String
         Dim codeBase As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase
         Dim path As String = System.IO.Path.GetDirectoryName(codeBase)
         Return path
@@ -172,7 +172,7 @@ Public Class Util
     ''' to the last accepted value in i and the caret moves to the end. An empty box sets i to
     ''' 0.
     ''' </summary>
-    Public Shared Sub handleOnlyDigital1(ByRef i As Integer, ByRef tb As System.Windows.Forms.TextBox)
+    Public Shared Sub handleOnlyDigitalText(ByRef i As Integer, ByRef tb As System.Windows.Forms.TextBox)
         Dim s As String = tb.Text
         If Not s Is Nothing And Not "".Equals(s) Then
             Try
@@ -193,18 +193,18 @@ Public Class Util
     Public Shared Function matched(ByVal src As String, ByVal searchStr As String, ByVal isMatchCase As Boolean, ByVal isWholeWordOnly As Boolean) As Boolean
         Dim result As Boolean = False
         If Not isBlankOrNull(src) And Not isBlankOrNull(searchStr) Then
-            Dim src1 As String = Nothing
+            Dim reg As String = Nothing
             If isWholeWordOnly Then
                 ' Whole-word mode needs whitespace on both sides of the match, so a word at
                 ' the very start or end of src does not match.
-                src1 = "\s" + searchStr + "\s"
+                reg = "\s" + searchStr + "\s"
             Else
-                src1 = searchStr
+                reg = searchStr
             End If
             If isMatchCase Then
-                result = Regex.IsMatch(src, src1)
+                result = Regex.IsMatch(src, reg)
             Else
-                result = Regex.IsMatch(src, src1, RegexOptions.IgnoreCase)
+                result = Regex.IsMatch(src, reg, RegexOptions.IgnoreCase)
             End If
         End If
         Return result
@@ -358,24 +358,24 @@ Public Class Util
         Dim success As Boolean = False
 
         ' NB The old fashioned way of allocating is a verbose way of solving the issue
-        Dim pointIn2 As Point()
+        Dim pointBuf As Point()
         ' Point(1) declares indexes 0 and 1, so the array has two elements, though only one
         ' point is requested.
-        pointIn2 = New Point(1) {}
+        pointBuf = New Point(1) {}
 
         Dim points As Integer = 1
         Dim pointsRetrieved As Integer
 
         Try
-            success = GetMouseMovePoints(pointIn2, points, pointsRetrieved)
+            success = GetMouseMovePoints(pointBuf, points, pointsRetrieved)
         Catch ex As System.Exception
             ' Cannot find entry point
         End Try
 
         ' Each coordinate is divided by 4 and rounded, so a raw X of 800 gives 200. If the
         ' call failed, the zero-initialised array yields (0,0).
-        pointIn.X = CType(pointIn2(0).X / 4, Int32)
-        pointIn.Y = CType(pointIn2(0).Y / 4, Int32)
+        pointIn.X = CType(pointBuf(0).X / 4, Int32)
+        pointIn.Y = CType(pointBuf(0).Y / 4, Int32)
 
         Return success
 
@@ -389,8 +389,7 @@ Public Class Util
         Dim p As New Point()
         GetMousePosition(p)
         p = tree.PointToClient(p)
-        Dim tvhti, tvhti1 As New TVHITTESTINFO
-        tvhti = tvhti1
+        Dim tvhti As New TVHITTESTINFO
         tvhti.pt = p
         ' tvhti is passed ByRef so that the flags and hItem written by this message can be
         ' read below.

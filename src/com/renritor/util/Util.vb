@@ -129,7 +129,7 @@ Public Class Util
     ''' On a parse failure the box is reset to i's previous value and the caret moved to the end;
     ''' empty text sets i to 0.
     ''' </summary>
-    Public Shared Sub handleOnlyDigital1(ByRef i As Integer, ByRef tb As TextBox)
+    Public Shared Sub handleOnlyDigitalText(ByRef i As Integer, ByRef tb As TextBox)
         Dim str As String = tb.Text
         If Not (str Is Nothing) And Not ("".Equals(str)) Then
             Try

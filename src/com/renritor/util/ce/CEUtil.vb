@@ -44,8 +44,7 @@ Namespace com.renritor.util.ce
 			CEUtil.GetMousePosition(pt)
 			' TVM_HITTEST expects client coordinates, so the screen point is converted first.
 			pt = tv.PointToClient(pt)
-			Dim tvhti, tvhti_tmp As New TVHITTESTINFO
-			tvhti = tvhti_tmp
+			Dim tvhti As New TVHITTESTINFO
 			tvhti.pt = pt
 			' Passed ByRef so the control can fill in flags and hItem.
 			CeCoreImport.SendMessage(hTv, TVMessage.TVM_HITTEST, IntPtr.Zero, tvhti)
@@ -66,8 +65,7 @@ Namespace com.renritor.util.ce
 			Dim pt As New Point
 			CEUtil.GetMousePosition(pt)
 			pt = tree.PointToClient(pt)
-			Dim tvhti, tvhti_tmp As New TVHITTESTINFO
-			tvhti = tvhti_tmp
+			Dim tvhti As New TVHITTESTINFO
 			tvhti.pt = pt
 			' Checks to see if a tree view item has been clicked.
 			CeCoreImport.SendMessage(hTree, TVMessage.TVM_HITTEST, IntPtr.Zero, tvhti)

@@ -30,7 +30,7 @@ Namespace com.renritor.util.ce
 			Dim result As Boolean = False
 			Dim clipMem As IntPtr = IntPtr.Zero
 
-			Dim ret2 As IntPtr
+			Dim retVal As IntPtr
 			' open clipboard by change owner to present
 			If Not CeCoreImport.OpenClipboard(IntPtr.Zero).Equals(IntPtr.Zero) Then
 				' remove last content in it
@@ -44,8 +44,8 @@ Namespace com.renritor.util.ce
 					If Not CeCoreImport.SetClipboardData(CF_UNICODETEXT, clipMem).Equals(IntPtr.Zero) Then
 
 						' close clipboard
-						ret2 = CeCoreImport.CloseClipboard()
-						If Not ret2.Equals(IntPtr.Zero) Then
+						retVal = CeCoreImport.CloseClipboard()
+						If Not retVal.Equals(IntPtr.Zero) Then
 							result = True
 						End If
 					Else

@@ -23,20 +23,20 @@ Public Class RegisterHKeys
     ''' the key code.
     ''' </summary>
     Public Shared Sub RegisterRecordKey(ByVal hWnd As IntPtr)
-        UnregisterFunc1(KeyModifiers.Windows, &HC1)
-        RegisterHotKey(hWnd, &HC1, KeyModifiers.Windows, &HC1)
+        UnregisterFunc1(KeyModifiers.Windows, KeysHardware.Hardware1)
+        RegisterHotKey(hWnd, KeysHardware.Hardware1, KeyModifiers.Windows, KeysHardware.Hardware1)
 
-        UnregisterFunc1(KeyModifiers.Windows, &HC2)
-        RegisterHotKey(hWnd, &HC2, KeyModifiers.Windows, &HC2)
+        UnregisterFunc1(KeyModifiers.Windows, KeysHardware.Hardware2)
+        RegisterHotKey(hWnd, KeysHardware.Hardware2, KeyModifiers.Windows, KeysHardware.Hardware2)
 
-        UnregisterFunc1(KeyModifiers.Windows, &HC3)
-        RegisterHotKey(hWnd, &HC3, KeyModifiers.Windows, &HC3)
+        UnregisterFunc1(KeyModifiers.Windows, KeysHardware.Hardware3)
+        RegisterHotKey(hWnd, KeysHardware.Hardware3, KeyModifiers.Windows, KeysHardware.Hardware3)
 
-        UnregisterFunc1(KeyModifiers.Windows, &HC4)
-        RegisterHotKey(hWnd, &HC4, KeyModifiers.Windows, &HC4)
+        UnregisterFunc1(KeyModifiers.Windows, KeysHardware.Hardware4)
+        RegisterHotKey(hWnd, KeysHardware.Hardware4, KeyModifiers.Windows, KeysHardware.Hardware4)
 
-        UnregisterFunc1(KeyModifiers.Windows, &HC5)
-        RegisterHotKey(hWnd, &HC5, KeyModifiers.Windows, &HC5)
+        UnregisterFunc1(KeyModifiers.Windows, KeysHardware.Hardware5)
+        RegisterHotKey(hWnd, KeysHardware.Hardware5, KeyModifiers.Windows, KeysHardware.Hardware5)
     End Sub
 End Class
 

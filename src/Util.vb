@@ -393,14 +393,14 @@ Public Class Util
         tvhti.pt = p
         ' tvhti is passed ByRef so that the flags and hItem written by this message can be
         ' read below.
-        SendMessage(hTree, 4369, IntPtr.Zero, tvhti)
+        SendMessage(hTree, TVMessage.TVM_HITTEST, IntPtr.Zero, tvhti)
 
         ' A tap that is not on an item label selects nothing.
         If (tvhti.flags And TVHT.TVHT_ONITEMLABEL) <> TVHT.TVHT_ONITEMLABEL Then
             Return
         End If
         ' NOTIFY only will be send when Style TVS_NOTIFY is set
-        SendMessage(hTree, 4363, 9, tvhti.hItem)
+        SendMessage(hTree, TVMessage.TVM_SELECTITEM, TVGN.TVGN_CARET, tvhti.hItem)
     End Sub
 
     ''' <summary>

@@ -145,9 +145,9 @@ Namespace com.renritor.util.ce
 			If val Is Nothing OrElse val.Length = 0 Then
 				Return IntPtr.Zero
 			End If
-			' Allocates length + 1 two-byte characters, so "abc" takes 8 bytes. &H40 asks for
-			' zeroed memory.
-			Dim ptr As IntPtr = CeCoreImport.LocalAllocCE(&H40, (val.Length + 1) * 2)
+			' Allocates length + 1 two-byte characters, so "abc" takes 8 bytes. LPtr asks for zeroed
+			' memory.
+			Dim ptr As IntPtr = CeCoreImport.LocalAllocCE(MemoryAllocFlags.MemoryAllocFlags_LPtr, (val.Length + 1) * 2)
 			If ptr.Equals(IntPtr.Zero) Then
 				Return IntPtr.Zero
 			End If

@@ -161,8 +161,8 @@ Public Class CeCoreImport
 
 
 	''' <summary>
-	''' Callers pass &amp;H40, the ZeroInit value in MemoryAllocFlags, and treat IntPtr.Zero as
-	''' failure.
+	''' Callers pass MemoryAllocFlags_LPtr (&amp;H40, which includes ZeroInit) and treat IntPtr.Zero
+	''' as failure.
 	''' </summary>
 	<DllImport("CoreDll", EntryPoint:="LocalAlloc")> _
 	Public Shared Function LocalAllocCE(ByVal uFlags As Integer, ByVal uBytes As Integer) As IntPtr

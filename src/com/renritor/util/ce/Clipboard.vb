@@ -36,7 +36,7 @@ Namespace com.renritor.util.ce
 				' remove last content in it
 				If CeCoreImport.EmptyClipboard() Then
 					' reserve buffer memory for input text
-					clipMem = CeCoreImport.LocalAllocCE(&H40, (text.Length + 1) * Marshal.SystemDefaultCharSize)
+					clipMem = CeCoreImport.LocalAllocCE(MemoryAllocFlags.MemoryAllocFlags_LPtr, (text.Length + 1) * Marshal.SystemDefaultCharSize)
 
 					' copy this string object to clipboard
 					clipMem = CEUtil.StringToPointer(text)

@@ -8,22 +8,22 @@ Public Class HotButton
     ''' handle of the window whose WndProc receives these messages.
     ''' </summary>
     Public Shared Sub Register5HotKey(ByVal hWnd As IntPtr)
-        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, 193)
+        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, KeysHardware.Hardware1)
 
-        CeCoreImport.RegisterHotKey(hWnd, 193, KeyModifiers.Windows, 193)
+        CeCoreImport.RegisterHotKey(hWnd, KeysHardware.Hardware1, KeyModifiers.Windows, KeysHardware.Hardware1)
 
-        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, 194)
-        CeCoreImport.RegisterHotKey(hWnd, 194, KeyModifiers.Windows, 194)
+        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, KeysHardware.Hardware2)
+        CeCoreImport.RegisterHotKey(hWnd, KeysHardware.Hardware2, KeyModifiers.Windows, KeysHardware.Hardware2)
 
-        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, 195)
-        CeCoreImport.RegisterHotKey(hWnd, 195, KeyModifiers.Windows, 195)
+        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, KeysHardware.Hardware3)
+        CeCoreImport.RegisterHotKey(hWnd, KeysHardware.Hardware3, KeyModifiers.Windows, KeysHardware.Hardware3)
 
-        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, 196)
-        CeCoreImport.RegisterHotKey(hWnd, 196, KeyModifiers.Windows, 196)
+        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, KeysHardware.Hardware4)
+        CeCoreImport.RegisterHotKey(hWnd, KeysHardware.Hardware4, KeyModifiers.Windows, KeysHardware.Hardware4)
 
 
-        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, 197)
-        CeCoreImport.RegisterHotKey(hWnd, 197, KeyModifiers.Windows, 197)
+        CeCoreImport.UnregisterFunc1(KeyModifiers.Windows, KeysHardware.Hardware5)
+        CeCoreImport.RegisterHotKey(hWnd, KeysHardware.Hardware5, KeyModifiers.Windows, KeysHardware.Hardware5)
     End Sub
 End Class
 

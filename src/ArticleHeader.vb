@@ -44,7 +44,6 @@ Public Class ArticleHeader
 
 
     Public Function getAllFieldNames() As System.Collections.ICollection
-        getAllFieldNames = Nothing
         getAllFieldNames = fieldMap.Keys
     End Function
 

@@ -328,7 +328,7 @@ Public Class DBOper
                 ' Only "n" means false here; any other non-NULL value means true. A NULL leaves
                 ' the field as GroupItem sets it.
                 If Not dr.IsDBNull(4) Then
-                    If "n".Equals(CType(dr.GetString(4).Trim, String)) Then
+                    If "n".Equals(dr.GetString(4).Trim) Then
                         group.allowpost = False
                     Else
                         group.allowpost = True
@@ -336,7 +336,7 @@ Public Class DBOper
                 End If
 
                 If Not dr.IsDBNull(5) Then
-                    If "n".Equals(CType(dr.GetString(5).Trim, String)) Then
+                    If "n".Equals(dr.GetString(5).Trim) Then
                         group.subed = False
                     Else
                         group.subed = True
@@ -860,39 +860,28 @@ Public Class DBOper
             Dim en As New SqlCeEngine("Data Source = " & dbFile)
             en.CreateDatabase()
 
-            Dim createServerSql As String = CREATE_SERVER_SQL
             ' The tables go into the file getConnection opens (storage path plus
             ' Constant.dbFileName), so dbFile must name that same file.
-            SqlCeUtil.exeNonQuery(createServerSql, getConnection)
+            SqlCeUtil.exeNonQuery(CREATE_SERVER_SQL, getConnection)
 
-            Dim createGroupSql As String = CREATE_GROUP_SQL
-            SqlCeUtil.exeNonQuery(createGroupSql, getConnection)
+            SqlCeUtil.exeNonQuery(CREATE_GROUP_SQL, getConnection)
 
-            Dim createArticleSql As String = CREATE_ARTICLE_SQL
+            SqlCeUtil.exeNonQuery(CREATE_ARTICLE_SQL, getConnection)
 
-            SqlCeUtil.exeNonQuery(createArticleSql, getConnection)
-
-            Dim createSaveArticleSql As String = CREATE_SAVEARTICLE_SQL
-            SqlCeUtil.exeNonQuery(createSaveArticleSql, getConnection)
+            SqlCeUtil.exeNonQuery(CREATE_SAVEARTICLE_SQL, getConnection)
 
             ' The indexes are created after all tables exist, since each refers to one of them.
-            Dim createUniqueServerNameSql As String = Unique_Server_Name_SQL
-            SqlCeUtil.exeNonQuery(createUniqueServerNameSql, getConnection)
+            SqlCeUtil.exeNonQuery(Unique_Server_Name_SQL, getConnection)
 
-            Dim createIndexGroupServerid As String = (INDEX_Group_Serverid_SQL)
-            SqlCeUtil.exeNonQuery(createIndexGroupServerid, getConnection)
+            SqlCeUtil.exeNonQuery(INDEX_Group_Serverid_SQL, getConnection)
 
-            Dim createIndexGroupGroupName As String = (INDEX_GROUP_GroupName_SQL)
-            SqlCeUtil.exeNonQuery(createIndexGroupGroupName, getConnection)
+            SqlCeUtil.exeNonQuery(INDEX_GROUP_GroupName_SQL, getConnection)
 
-            Dim createIndexGroupSubed As String = (INDEX_GROUP_Subed_SQL)
-            SqlCeUtil.exeNonQuery(createIndexGroupSubed, getConnection)
+            SqlCeUtil.exeNonQuery(INDEX_GROUP_Subed_SQL, getConnection)
 
-            Dim createIndexArticleGroupid As String = (INDEX_Article_Groupid_SQL)
-            SqlCeUtil.exeNonQuery(createIndexArticleGroupid, getConnection)
+            SqlCeUtil.exeNonQuery(INDEX_Article_Groupid_SQL, getConnection)
 
-            Dim createUniqueArticleMessageId As String = (Unique_Artilce_Messageid_SQL)
-            SqlCeUtil.exeNonQuery(createUniqueArticleMessageId, getConnection)
+            SqlCeUtil.exeNonQuery(Unique_Artilce_Messageid_SQL, getConnection)
 
         Catch ex As SqlCeException
         End Try
@@ -906,7 +895,7 @@ Public Class DBOper
     <MethodImpl(MethodImplOptions.Synchronized)> _
     Shared Function getConnection() As SqlCeConnection
         getConnCount += 1
-        If (newsConn) Is Nothing = False Then
+        If Not newsConn Is Nothing Then
             ' Renews on call 50, 100, 150 and so on, or when more than 120000 ms (two minutes)
             ' have passed since the last open.
             If ((getConnCount Mod connReopenCount = 0) OrElse Environment.TickCount - lastConnectTime > 120000) Then

@@ -148,9 +148,6 @@ Public Class DLStatusForm
         Dim gi As GroupItem
         Dim maxSvrArticleId As Integer
         Dim body As String
-        Dim miniaturepic As String
-        Dim beginTime As DateTime = DateTime.Now
-        Dim articleid As Long = beginTime.Ticks()
         If (serverItem.session.forceStart() <> Errs.OK) Then
             Me.Invoke(New EventHandler(AddressOf closeForm))
             Return -1
@@ -160,7 +157,6 @@ Public Class DLStatusForm
             ' group's article number as this group's high mark.
             maxSvrArticleId = 0
             If isCanceled Then Exit For
-            Dim noncachedArticleLabel As Windows.Forms.Label = New Windows.Forms.Label()
             Dim newArticleIds As ArrayList = New ArrayList()
 
             Cursor.Current = Cursors.WaitCursor
@@ -211,7 +207,6 @@ Public Class DLStatusForm
                     If (Util.isBlankOrNull(newsSubject)) Then
                         newsSubject = Constant.NoSubject
                     End If
-                    If (d = Nothing) Then d = Nothing
                     If (Config.instant.isDownloadArticleBody) Then
                         Try
                             lines = CInt(ah.getFieldValue(ArticleHeader.LINES))

@@ -91,8 +91,6 @@ Public Class DownloadThread
     Private Function downloadGroupArticle(ByRef serverItem As ServerItem, ByRef downloadGroups As ArrayList) As Integer
         Dim i As Integer
         Dim newsArticleId As Integer
-        Dim start As DateTime = DateTime.Now
-        Dim startTick As Long = start.Ticks
         Dim gi As GroupItem
         If isCanceled Then GoTo finishDownload
         strStatus = "Downloading articles..."
@@ -103,7 +101,6 @@ Public Class DownloadThread
             ' Nothing is fetched yet for this group, so finishDownload stores no other group's id.
             newsArticleId = 0
             If isCanceled Then Exit For
-            Dim temp As New System.Windows.Forms.Label
             Dim NewArticleIds As ArrayList = New ArrayList
 
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
@@ -158,9 +155,6 @@ Public Class DownloadThread
                     End If
                     If Util.isBlankOrNull(subject) Then
                         subject = Constant.NoSubject
-                    End If
-                    If DateTime.Compare(newsDate, Nothing) = 0 Then
-                        newsDate = Nothing
                     End If
                     Dim iLines As Int32 = 0
                     If Config.instant.isDownloadArticleBody Then

@@ -61,7 +61,7 @@ Partial Public Class ServerForm
 			If si.session.userName IsNot Nothing Then
 				txtUsername.Text = si.session.userName
 			End If
-			If si.session.passwd Is Nothing = False Then
+			If si.session.passwd IsNot Nothing Then
 				txtPassword.Text = si.session.passwd
 			End If
 		Else

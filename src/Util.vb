@@ -106,21 +106,19 @@ Public Class Util
         End Try
 
         Try
-            Dim tmp As String = str.Clone
             ' zzz needs a colon in the offset. With a two-digit day the offset sign sits at
             ' index 26, so inserting at 29 turns "+0800" into "+08:00". A shorter string makes
             ' Insert throw, and the next attempt runs.
-            tmp = tmp.Insert(29, ":")
+            Dim tmp As String = str.Insert(29, ":")
             dt = DateTime.ParseExact(tmp, "ddd, dd MMM yyyy HH\:mm\:ss zzz", System.Globalization.DateTimeFormatInfo.InvariantInfo)
             Return dt.ToLocalTime()
         Catch ex As Exception
 
         End Try
         Try
-            Dim tmp As String = str.Clone
             ' With a one-digit day the offset starts one character earlier, at 25, so the
             ' colon goes in at 28.
-            tmp = tmp.Insert(28, ":")
+            Dim tmp As String = str.Insert(28, ":")
             dt = DateTime.ParseExact(tmp, "ddd, d MMM yyyy HH\:mm\:ss zzz", System.Globalization.DateTimeFormatInfo.InvariantInfo)
             Return dt.ToLocalTime()
         Catch ex As Exception
@@ -128,19 +126,15 @@ Public Class Util
         End Try
 
         Try
-            Dim tmp As String = str.Clone
-
             ' Forms without a weekday are passed unchanged, so their offset must already
             ' contain the colon.
-            dt = DateTime.ParseExact(tmp, "dd MMM yyyy HH\:mm\:ss zzz", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+            dt = DateTime.ParseExact(str, "dd MMM yyyy HH\:mm\:ss zzz", System.Globalization.DateTimeFormatInfo.InvariantInfo)
             Return dt.ToLocalTime()
         Catch ex As Exception
 
         End Try
         Try
-            Dim tmp As String = str.Clone
-
-            dt = DateTime.ParseExact(tmp, "d MMM yyyy HH\:mm\:ss zzz", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+            dt = DateTime.ParseExact(str, "d MMM yyyy HH\:mm\:ss zzz", System.Globalization.DateTimeFormatInfo.InvariantInfo)
             Return dt.ToLocalTime()
         Catch ex As Exception
 

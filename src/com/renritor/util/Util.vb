@@ -72,39 +72,33 @@ Public Class Util
         ' The zzz specifier wants a colon in the offset. "Mon, 05 Jan 2004 10:20:30 +0800" has its
         ' offset hours at 27 and 28, so inserting at 29 gives "+08:00".
         Try
-            Dim str_ As String = CType(str.Clone(), String)
-            str_ = str_.Insert(29, ":")
-            t = DateTime.ParseExact(str_, "ddd, dd MMM yyyy HH\:mm\:ss zzz", DateTimeFormatInfo.InvariantInfo)
+            Dim tmp As String = str.Insert(29, ":")
+            t = DateTime.ParseExact(tmp, "ddd, dd MMM yyyy HH\:mm\:ss zzz", DateTimeFormatInfo.InvariantInfo)
             t = t.ToLocalTime()
             Return t
         Catch e As Exception
         End Try
         ' With a one-digit day every position shifts left by one, so the colon goes in at 28.
         Try
-            Dim str_ As String = CType(str.Clone(), String)
-            str_ = str_.Insert(28, ":")
-            t = DateTime.ParseExact(str_, "ddd, d MMM yyyy HH\:mm\:ss zzz", DateTimeFormatInfo.InvariantInfo)
+            Dim tmp As String = str.Insert(28, ":")
+            t = DateTime.ParseExact(tmp, "ddd, d MMM yyyy HH\:mm\:ss zzz", DateTimeFormatInfo.InvariantInfo)
             t = t.ToLocalTime()
             Return t
         Catch e As Exception
         End Try
         Try
-            Dim str_ As String = CType(str.Clone(), String)
-            t = DateTime.ParseExact(str_, "dd MMM yyyy HH\:mm\:ss zzz", DateTimeFormatInfo.InvariantInfo)
+            t = DateTime.ParseExact(str, "dd MMM yyyy HH\:mm\:ss zzz", DateTimeFormatInfo.InvariantInfo)
             t = t.ToLocalTime()
             Return t
         Catch e As Exception
         End Try
         Try
-            Dim str_ As String = CType(str.Clone(), String)
-            t = DateTime.ParseExact(str_, "d MMM yyyy HH\:mm\:ss zzz", DateTimeFormatInfo.InvariantInfo)
+            t = DateTime.ParseExact(str, "d MMM yyyy HH\:mm\:ss zzz", DateTimeFormatInfo.InvariantInfo)
             t = t.ToLocalTime()
             Return t
         Catch e As Exception
         End Try
 
-        If t = Nothing Then
-        End If
         Return t
     End Function
 

@@ -50,16 +50,16 @@ Public Class ButtonMessageWindow
     'of the current message window that is being referenced        
     Public Shared WM_HOTKEY As Integer = &H312
     'Stores a reference of the parent class        
-    Private example As HardBtnHandle
-    Public Sub New(ByVal example As HardBtnHandle)
-        Me.example = example
+    Private handler As HardBtnHandle
+    Public Sub New(ByVal handler As HardBtnHandle)
+        Me.handler = handler
     End Sub
 
-    'WndProc is overridden to look for the WM_HOTKEY message when it occures it is handled by the buttonPressed method        
+    'WndProc is overridden to look for the WM_HOTKEY message when it occures it is handled by the hardBtnPressed method        
     Protected Overrides Sub WndProc(ByRef msg As Message)
         Select Case msg.Msg
             Case WM_HOTKEY
-                example.hardBtnPressed(msg.WParam.ToInt32())
+                handler.hardBtnPressed(msg.WParam.ToInt32())
             Case Else
                 MyBase.WndProc(msg)
         End Select

@@ -30,8 +30,8 @@ End Class
 Public Class ButtonMessageWindow
     Inherits MessageWindow
 
-    ' Keep track of the ButtonExample object
-    Private example As HardBtnHandle
+    ' Keep track of the handler
+    Private handler As HardBtnHandle
 
     ''' <summary>
     ''' Windows WM_HOTKEY message id; its WParam holds the registered hotkey id.
@@ -39,21 +39,21 @@ Public Class ButtonMessageWindow
     Public Shared WM_HOTKEY As Integer = &H312
 
     ' This constructor simply copies the caller's
-    ' ButtonExample reference for our use
-    Public Sub New(ByVal example As HardBtnHandle)
+    ' handler reference for our use
+    Public Sub New(ByVal handler As HardBtnHandle)
         MyBase.New()
 
-        Me.example = example
+        Me.handler = handler
     End Sub
 
     ' Override WndProc to handle WM_HOTKEY messages
-    ' Simply notify our ButtonExample object that a
+    ' Simply notify our handler that a
     ' hotkey message was received
     Protected Overrides Sub WndProc(ByRef msg As Microsoft.WindowsCE.Forms.Message)
         ' Hotkey messages go only to the handler; every other message goes to the base window.
         Select Case msg.Msg
             Case ButtonMessageWindow.WM_HOTKEY
-                example.hardBtnPressed(msg.WParam.ToInt32())
+                handler.hardBtnPressed(msg.WParam.ToInt32())
             Case Else
                 MyBase.WndProc(msg)
         End Select

@@ -26,11 +26,11 @@ Public Class EditUtil
                 Clipboard.SetClipboardText(src.SelectedText)
             End If
             ' remove selection
-            Dim firstMatch As Integer = src.SelectionStart()
+            Dim selectionStart As Integer = src.SelectionStart()
             ' Example: text "abcdef" with SelectionStart 2 and SelectionLength 3 gives p1 "ab" and
             ' p2 "f", so the result is "abf".
-            Dim p1 As String = src.Text.Substring(0, firstMatch)
-            Dim p2 As String = src.Text.Substring(firstMatch + src.SelectionLength)
+            Dim p1 As String = src.Text.Substring(0, selectionStart)
+            Dim p2 As String = src.Text.Substring(selectionStart + src.SelectionLength)
             src.Text = p1 + p2
         End If
     End Sub
@@ -43,9 +43,9 @@ Public Class EditUtil
         ' Same splice as cut, but nothing is placed on the clipboard.
         If (Not (src.ReadOnly) And src.Enabled) Then
             ' remove selection
-            Dim firstMatch As Integer = src.SelectionStart()
-            Dim p1 As String = src.Text.Substring(0, firstMatch)
-            Dim p2 As String = src.Text.Substring(firstMatch + src.SelectionLength)
+            Dim selectionStart As Integer = src.SelectionStart()
+            Dim p1 As String = src.Text.Substring(0, selectionStart)
+            Dim p2 As String = src.Text.Substring(selectionStart + src.SelectionLength)
             src.Text = p1 + p2
         End If
     End Sub
@@ -55,13 +55,13 @@ Public Class EditUtil
             ' then the box is left as it is.
             Dim txt As String = Clipboard.GetClipboardText()
             If (Not txt Is Nothing) Then
-                Dim firstMatch As Integer = src.SelectionStart()
-                Dim p1 As String = src.Text.Substring(0, firstMatch)
-                Dim p2 As String = src.Text.Substring(firstMatch + src.SelectionLength)
+                Dim selectionStart As Integer = src.SelectionStart()
+                Dim p1 As String = src.Text.Substring(0, selectionStart)
+                Dim p2 As String = src.Text.Substring(selectionStart + src.SelectionLength)
                 ' The pasted text replaces the selection. With no selection it is inserted at the
                 ' caret, which then stands after it.
                 src.Text = p1 + txt + p2
-                src.SelectionStart = firstMatch + txt.Length
+                src.SelectionStart = selectionStart + txt.Length
             End If
         End If
     End Sub
